@@ -1,0 +1,5 @@
+using System;
+using System.Reflection;
+
+[assembly: AssemblyTitle(NAssemblyInfo.TitleBase)]
+[assembly: AssemblyVersion(NComponentInfo.Version + "." + NAssemblyInfo.VersionBuildRevision)]
