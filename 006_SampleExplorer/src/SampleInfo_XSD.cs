@@ -167,3 +167,66 @@ public class BrowseListBrowseItemLink {
         }
     }
 }
+
+[GeneratedCodeAttribute("xsd", "2.0.50727.42")]
+[SerializableAttribute()]
+[DebuggerStepThroughAttribute()]
+[DesignerCategoryAttribute("code")]
+[XmlTypeAttribute(AnonymousType=true, Namespace="http://www.neurotechnology.com/SampleExplorer")]
+[XmlRootAttribute(Namespace="http://www.neurotechnology.com/SampleExplorer", IsNullable=false)]
+public class sampleInfo {
+    
+    private string titleField;
+    
+    private string descriptionField;
+    
+    private sampleInfoTag[] tagField;
+    
+    public string title {
+        get {
+            return this.titleField;
+        }
+        set {
+            this.titleField = value;
+        }
+    }
+    
+    public string description {
+        get {
+            return this.descriptionField;
+        }
+        set {
+            this.descriptionField = value;
+        }
+    }
+    
+    [XmlElementAttribute("tag")]
+    public sampleInfoTag[] tag {
+        get {
+            return this.tagField;
+        }
+        set {
+            this.tagField = value;
+        }
+    }
+}
+
+[GeneratedCodeAttribute("xsd", "2.0.50727.42")]
+[SerializableAttribute()]
+[DebuggerStepThroughAttribute()]
+[DesignerCategoryAttribute("code")]
+[XmlTypeAttribute(AnonymousType=true, Namespace="http://www.neurotechnology.com/SampleExplorer")]
+public class sampleInfoTag {
+    
+    private string valueField;
+    
+    [XmlTextAttribute()]
+    public string Value {
+        get {
+            return this.valueField;
+        }
+        set {
+            this.valueField = value;
+        }
+    }
+}
