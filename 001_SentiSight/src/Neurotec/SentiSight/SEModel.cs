@@ -105,6 +105,20 @@ namespace Neurotec.SentiSight
 		#region Public methods
 
 		/// <summary>
+		/// Saves the model into a new buffer that the caller owns; Load reads it back.
+		/// </summary>
+		public NBuffer Save()
+		{
+			HNObject hBuffer;
+			NResult.Check(SEModelSaveToMemoryN(SafeHandle, 0, out hBuffer));
+			return NObject.FromHandle<NBuffer>(hBuffer);
+		}
+
+		#endregion
+
+		#region Public methods
+
+		/// <summary>
 		/// The quality is a single byte per reference id; an unknown id surfaces as an exception
 		/// from NResult.Check, not a sentinel value.
 		/// </summary>
@@ -194,6 +208,13 @@ namespace Neurotec.SentiSight
 			UIntPtr bufferSize, // nuint
 			uint flags,
 			out UIntPtr size
+		);
+
+		[DllImport(SentiSight.DllName, CallingConvention = CallingConvention.Winapi)]
+		private static extern int SEModelSaveToMemoryN(
+			HNObject hModel,
+			uint flags,
+			out HNObject hBuffer // HNBuffer
 		);
 
 		[DllImport(SentiSight.DllName, CallingConvention = CallingConvention.Winapi)]

@@ -9,7 +9,7 @@ namespace Neurotec.SentiSight
 	[Serializable]
 	public enum SEStatus
 	{
-		Succeeded = 1,
+		Ok = 1,
 		MaskIsEmpty = 2,
 		ShapeNotValid = 3,
 		NothingToLearn = 4,

@@ -1,0 +1,93 @@
+/*
+ * Stand-in: the SentiSight engine's objects (engine, model, recognition details), shared by the
+ * engine's source files. Written for this repository.
+ */
+#ifndef SE_ENGINE_H
+#define SE_ENGINE_H
+
+#include <pthread.h>
+#include "core.h"
+
+/* Statuses, as SEStatus in 001 numbers them. */
+enum { SE_OK = 1, SE_MASK_IS_EMPTY = 2, SE_SHAPE_NOT_VALID = 3, SE_NOTHING_TO_LEARN = 4, SE_MODEL_IS_EMPTY = 5, SE_MODEL_IS_NOT_GENERALIZED = 6 };
+
+/* The engine's named settings, in the order of the property table in engine.c. */
+enum
+{
+	P_ENHANCE_MASK, P_LRN_MODE, P_GENERALIZATION_THRESHOLD, P_LRN_FEATURE_TYPE, P_LRN_SHAPE_SCALING_LEVEL,
+	P_LRN_IMAGE_RESCALE_FACTOR, P_LRN_USE_COLOR, P_USE_TRACKING, P_REC_SPEED, P_REC_TRANSFORM_TYPE,
+	P_REC_THRESHOLD, P_REC_FEATURE_TYPE, P_REC_SHAPE_SCALING_LEVEL, P_REC_IMAGE_RESCALE_FACTOR,
+	P_REC_TRACKING_PERIOD, P_REC_USE_COLOR, P_ADAPTING_SEP, P_NUM_THREADS, P_COUNT
+};
+
+#define SE_HIST_BINS 64
+
+/* One enrolled region: a grayscale template with its mask, outline and colour histogram. */
+typedef struct
+{
+	uint32_t id;
+	uint8_t quality;
+	int width, height;
+	uint8_t *gray;
+	uint8_t *mask;
+	int point_count;
+	PointD *points; /* outline in template coordinates */
+	float hist[SE_HIST_BINS];
+} SERegion;
+
+typedef struct
+{
+	NObj base;
+	SERegion *regions;
+	int count, capacity;
+	uint32_t next_id;
+	int generalized;
+	/* after generalization: the indexes of the regions that recognition uses */
+	int *general;
+	int general_count;
+} SEModelObj;
+
+typedef struct
+{
+	NObj base;
+	double score;
+	NObj *model_id;
+	int object_id;
+	int transform_type;
+	int tracked;
+	SEShapeObj *shape;
+	SEShapeObj *model_shape; /* outline in model coordinates */
+	double model_to_image[9];
+	double image_to_model[9];
+} SEDetailsObj;
+
+typedef struct
+{
+	NObj base;
+	pthread_mutex_t lock;
+	double props[P_COUNT];
+	void *recognition; /* owned by recognize.c */
+	void *separation; /* owned by separate.c */
+} SEEngineObj;
+
+extern const NTypeInfo SEModelType, SEEngineType, SEDetailsType;
+
+SEModelObj *se_model_new(void);
+int se_model_add_region(SEModelObj *model, SERegion *region);
+void se_region_free(SERegion *region);
+int se_region_copy(SERegion *dst, const SERegion *src);
+
+#define GET_ENGINE(obj) \
+	SEEngineObj *engine = (SEEngineObj *)(obj); \
+	if (!n_is(obj, &SEEngineType)) \
+		return n_error(N_E_ARGUMENT, "not an engine")
+#define GET_MODEL(obj) \
+	SEModelObj *model = (SEModelObj *)(obj); \
+	if (!n_is(obj, &SEModelType)) \
+		return n_error(N_E_ARGUMENT, "not a model")
+
+/* Hooks of recognize.c and separate.c, called when an engine is freed. */
+void se_recognition_free(SEEngineObj *engine);
+void se_separation_free(SEEngineObj *engine);
+
+#endif
