@@ -84,7 +84,7 @@ namespace Neurotec.Samples.Controls
 			if (shapes.Count > 0)
 			{
 				// statuses, ids and objSelections line up by index.
-				statuses = engine.Learning.AddToModel(model, image, masks.ToArray(), shapes.ToArray(), ref ids);
+				statuses = engine.Learning.AddToModel(model, image, masks.ToArray(), shapes.ToArray(), out ids);
 				quality = string.Empty;
 				for (int i = 0; i < statuses.Length; i++)
 				{

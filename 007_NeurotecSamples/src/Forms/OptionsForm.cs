@@ -33,7 +33,7 @@ namespace Neurotec.Samples.Forms
 		private static readonly List<KeyValuePair<string, SERecTransformType>> SeRecTransformTypes = new List<KeyValuePair<string, SERecTransformType>>
 		{
 			new KeyValuePair<string, SERecTransformType>("Auto", SERecTransformType.Auto),
-			new KeyValuePair<string, SERecTransformType>("Pespective", SERecTransformType.Perspective),
+			new KeyValuePair<string, SERecTransformType>("Pespective", SERecTransformType.Pespective),
 			new KeyValuePair<string, SERecTransformType>("Affine", SERecTransformType.Affine),
 			new KeyValuePair<string, SERecTransformType>("Similarity", SERecTransformType.Similarity),
 		};

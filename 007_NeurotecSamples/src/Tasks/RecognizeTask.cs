@@ -6,7 +6,7 @@ using Neurotec.Images;
 
 using Neurotec.Samples.Controls;
 using Neurotec.Samples.Source;
-using Neurotec.Samples.Source.Properties;
+using Neurotec.Samples.Properties;
 using Neurotec.Samples.Forms;
 
 namespace Neurotec.Samples.Tasks
