@@ -23,6 +23,30 @@ Namespace Controls
 			End Set
 		End Property
 
+		Private Sub SetBitmap(ByVal bitmap As Bitmap)
+			' Calls from the camera thread wait until the UI thread has stored and drawn the
+			' bitmap.
+			If InvokeRequired Then
+				Invoke(New SetBitmapCallback(AddressOf SetBitmap), bitmap)
+				Return
+			End If
+
+			Me._image = bitmap
+			If Me._image IsNot Nothing Then
+				' Stretch draws at the view's size, otherwise at the image's pixel size.
+				If BackgroundImageLayout = ImageLayout.Stretch Then
+					Me._drawSize = New Size(Width, Height)
+				Else
+					Me._drawSize = New Size(Me._image.Width, Me._image.Height)
+				End If
+				DataChanged(Me._drawSize.Width, Me._drawSize.Height)
+			Else
+				DataChanged(1, 1)
+			End If
+
+			Refresh()
+		End Sub
+
 		Protected Overrides Sub OnResize(ByVal eventargs As EventArgs)
 			' Recompute the view layout for the current image size whenever the control is
 			' resized.

@@ -113,7 +113,7 @@ Namespace WizardPages
 				' non-success status is thrown and handled by the Catch below.
 				If (Not _model.IsEmpty) AndAlso (Not _model.IsGeneralized) Then
 					Dim generalizationStatus As SEStatus = _engine.Learning.GeneralizeModel(_model)
-					If generalizationStatus <> SEStatus.Success Then
+					If generalizationStatus <> SEStatus.Ok Then
 						Throw New Exception(String.Format("Failed to generalize model. Status: {0}", generalizationStatus))
 					End If
 				End If

@@ -62,11 +62,11 @@ Namespace WizardPages
 					Dim trackedModelID As String = CStr(recognitionDetail.ModelId)
 					Dim shape As PointD
 					' Tracked details carry their shape directly. The others are read without a
-					' transform.
+					' transform type of their own: Auto leaves it to the engine.
 					If recognitionDetail.IsTracked Then
 						shape = recognitionDetail.Shape.Center
 					Else
-						shape = recognitionDetail.GetShape(SERecTransformType.None).Center
+						shape = recognitionDetail.GetShape(SERecTransformType.Auto).Center
 					End If
 
 					label += String.Format("   {0} - Similarity: {1}, X: {2}, Y: {3}" & vbCrLf, trackedModelID, recognitionDetail.Score, CInt(Fix(shape.X)), CInt(Fix(shape.Y)))
