@@ -179,6 +179,11 @@ namespace Neurotec.Samples.Controls
 			_tool.OnMouseMove(this, TransformMouseEvents(e));
 		}
 
+		protected override void OnMouseUp(MouseEventArgs e)
+		{
+			_tool.OnMouseUp(this, TransformMouseEvents(e));
+		}
+
 		protected override void OnKeyDown(KeyEventArgs e)
 		{
 			_tool.OnKeyDown(this, e);

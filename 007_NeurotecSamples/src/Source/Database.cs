@@ -350,6 +350,7 @@ namespace Neurotec.Samples.Source
 				SQLiteCommand command = new SQLiteCommand(_sqliteConnection);
 				command.CommandText = "SELECT last_insert_rowid();";
 				SQLiteDataReader dataReader = command.ExecuteReader();
+				dataReader.Read();
 				int Id = Convert.ToInt32(dataReader[0]);
 				return Id;
 			}

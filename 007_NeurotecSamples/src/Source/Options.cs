@@ -186,12 +186,14 @@ namespace Neurotec.Samples.Source
 		// public properties
 		//-----------------------------------------------------------------
 
+		[XmlIgnore]
 		public Color ActiveShapeColor
 		{
 			get { return _activeShapeColor; }
 			set { _activeShapeColor = value; }
 		}
 
+		[XmlIgnore]
 		public Color InactiveShapeColor
 		{
 			get { return _inactiveShapeColor; }
