@@ -22,6 +22,8 @@ Public Partial Class MainForm
 
 	Public Sub New()
 		InitializeComponent()
+		' The save page is filled once the wizard selects it; its Enter also comes on focus moves inside it.
+		AddHandler wizardControl.Selected, Sub(sender, e) If e.TabPage Is wpSaveModel Then OnSaveModelEnter(sender, e)
 
 		' Restricting DeviceTypes to cameras lets wpSelectCamera_Enter iterate Devices as NCamera.
 		_deviceManager = New NDeviceManager() With {.DeviceTypes = NDeviceType.Camera, .AutoPlug = True}
@@ -195,7 +197,7 @@ Public Partial Class MainForm
 		wizardControl.SelectTab("wpLearnModelBackground")
 	End Sub
 
-	Private Sub OnSaveModelEnter(ByVal sender As Object, ByVal e As EventArgs) Handles wpSaveModel.Enter
+	Private Sub OnSaveModelEnter(ByVal sender As Object, ByVal e As EventArgs)
 		lvModels.Items.Clear()
 		' The default name numbers the new model after the ones already stored. With two saved
 		' models it is "Model 3".

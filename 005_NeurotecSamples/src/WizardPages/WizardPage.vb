@@ -6,7 +6,7 @@ Namespace WizardPages
 	Friend Delegate Sub SetPage(name As String)
 
 	''' <summary>
-	''' Wraps a tab page. The tab's Enter and Leave call OnEnter and OnLeave, and a timer drives
+	''' Wraps a tab page. The wizard's selecting and leaving it call OnEnter and OnLeave, and a timer drives
 	''' OnTimerTick.
 	''' </summary>
 	Public Class WizardPage
@@ -23,8 +23,8 @@ Namespace WizardPages
 			_timer.Interval = 1000
 			AddHandler _timer.Tick, AddressOf OnTimerTick
 			_timer.Enabled = False
-			AddHandler page.Enter, AddressOf OnTabPageEnter
-			AddHandler page.Leave, AddressOf OnTabPageLeave
+			AddHandler wizardControl.Selected, Sub(sender, e) If e.TabPage Is page Then OnTabPageEnter(sender, e)
+			AddHandler wizardControl.Deselected, Sub(sender, e) If e.TabPage Is page Then OnTabPageLeave(sender, e)
 		End Sub
 
 		Public Sub StartTimer()
