@@ -22,6 +22,9 @@ enum
 
 #define SE_HIST_BINS 64
 
+/* Feature types, as SEFeatureType in 001 numbers them: bits of the grey levels and their edges. */
+enum { SE_FEATURE_BLOB = 1, SE_FEATURE_SHAPE = 2 };
+
 /* One enrolled region: a grayscale template with its mask, outline and colour histogram. */
 typedef struct
 {
@@ -32,7 +35,8 @@ typedef struct
 	uint8_t *mask;
 	int point_count;
 	PointD *points; /* outline in template coordinates */
-	float hist[SE_HIST_BINS];
+	float hist[SE_HIST_BINS]; /* all zero when learned without colour */
+	float scale; /* template pixels per pixel of the learned image */
 } SERegion;
 
 typedef struct
@@ -85,6 +89,18 @@ int se_region_copy(SERegion *dst, const SERegion *src);
 	SEModelObj *model = (SEModelObj *)(obj); \
 	if (!n_is(obj, &SEModelType)) \
 		return n_error(N_E_ARGUMENT, "not a model")
+
+/* Image helpers of learn.c that recognition and separation share. */
+/* A resampled copy of a float image whose rows lie stride values apart: area average when shrinking, linear when growing. */
+float *se_resample(const float *src, int sw, int sh, size_t stride, int dw, int dh);
+/* The edge strength of each pixel (sum of the central differences). */
+float *se_gradient(const float *src, int w, int h);
+/* The image's grey levels as floats, width * height values. */
+float *se_gray_float(const NImageObj *image);
+/* The colour histogram bin of a pixel: two bits of each of red, green and blue. */
+int se_color_bin(const NImageObj *image, uint32_t x, uint32_t y);
+/* Grows (dilates) or shrinks (erodes) a 0/1 mask by one pixel, 3x3. */
+int se_morph(uint8_t *mask, int w, int h, int grow);
 
 /* Hooks of recognize.c and separate.c, called when an engine is freed. */
 void se_recognition_free(SEEngineObj *engine);

@@ -106,7 +106,8 @@ int se_model_add_region(SEModelObj *model, SERegion *region)
 	return N_OK;
 }
 
-/* Serialized form: "SEM1", next id, generalized flag, the regions, the generalized indexes. */
+/* Serialized form: "SEM1", next id, generalized flag, the regions (each with its learned scale last),
+ * the generalized indexes. */
 
 typedef struct
 {
@@ -146,7 +147,7 @@ static int model_write(const SEModelObj *model, Stream *s)
 		int32_t fields[5] = { (int32_t)r->id, r->quality, r->width, r->height, r->point_count };
 		size_t pixels = (size_t)r->width * r->height;
 		ok = put(s, fields, sizeof(fields)) && put(s, r->gray, pixels) && put(s, r->mask, pixels)
-			&& put(s, r->points, r->point_count * sizeof(PointD)) && put(s, r->hist, sizeof(r->hist));
+			&& put(s, r->points, r->point_count * sizeof(PointD)) && put(s, r->hist, sizeof(r->hist)) && put(s, &r->scale, sizeof(r->scale));
 	}
 	return ok && put(s, &model->general_count, sizeof(int32_t)) && put(s, model->general, model->general_count * sizeof(int32_t));
 }
@@ -177,7 +178,7 @@ static int model_read(SEModelObj *model, Stream *s)
 		r.points = malloc(r.point_count * sizeof(PointD) + 1);
 		if (!r.gray || !r.mask || !r.points || !get(s, r.gray, pixels) || !get(s, r.mask, pixels)
 			|| !get(s, r.points, r.point_count * sizeof(PointD)) || !get(s, r.hist, sizeof(r.hist))
-			|| se_model_add_region(model, &r) < 0)
+			|| !get(s, &r.scale, sizeof(r.scale)) || !(r.scale > 0) || se_model_add_region(model, &r) < 0)
 		{
 			se_region_free(&r);
 			return n_error(N_E_FORMAT, "model data is damaged");
