@@ -10,7 +10,7 @@ using Neurotec.Devices;
 namespace Neurotec.Samples.Tests
 {
 	/// <summary>
-	/// Stand-in cameras over folders of plain coloured frames, and one UI thread for every test: under
+	/// Stand-in cameras over a folder of plain coloured frames, and one UI thread for every test: under
 	/// Mono, windows and their posted messages belong to the thread that made the first of them.
 	/// </summary>
 	internal static class Support
@@ -73,11 +73,13 @@ namespace Neurotec.Samples.Tests
 		}
 
 		/// <summary>
-		/// The first camera of STUB_CAMERAS set to a new folder of the frames in Colors, each 40x30.
+		/// The frames in Colors, each 40x30, written once next to the test assembly.
 		/// </summary>
-		public static NCamera Camera()
+		private static readonly string FramesFolder = WriteFrames();
+
+		private static string WriteFrames()
 		{
-			string folder = Path.Combine(Path.GetTempPath(), "frames-" + Guid.NewGuid().ToString("N"));
+			string folder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "frames");
 			Directory.CreateDirectory(folder);
 			for (int i = 0; i < Colors.Length; i++)
 			{
@@ -88,8 +90,16 @@ namespace Neurotec.Samples.Tests
 					bitmap.Save(Path.Combine(folder, i + ".png"), ImageFormat.Png);
 				}
 			}
+			return folder;
+		}
+
+		/// <summary>
+		/// A new camera over FramesFolder, the first of STUB_CAMERAS while the manager lists them.
+		/// </summary>
+		public static NCamera Camera()
+		{
 			string cameras = Environment.GetEnvironmentVariable("STUB_CAMERAS");
-			Environment.SetEnvironmentVariable("STUB_CAMERAS", folder);
+			Environment.SetEnvironmentVariable("STUB_CAMERAS", FramesFolder);
 			try
 			{
 				NDeviceManager manager = new NDeviceManager { DeviceTypes = NDeviceType.Camera };
