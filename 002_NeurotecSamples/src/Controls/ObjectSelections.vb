@@ -133,7 +133,7 @@ Namespace Controls
 
 		''' <summary>
 		''' A committed selection is taken out of the model, which is then generalized if needed and
-		''' registered again under modelId. An uncommitted one is only dropped from the list.
+		''' registered again under modelId if regions remain. An uncommitted one is only dropped from the list.
 		''' Afterwards the first selection becomes active.
 		''' </summary>
 		Public Sub DeleteActiveSelection(engine As SEEngine, model As SEModel, modelId As Object)
@@ -141,7 +141,13 @@ Namespace Controls
 				If _active.IsCommited Then
 					engine.Recognition.RemoveModel(modelId)
 					engine.Learning.RemoveFromModel(model, _active.Id)
-					Dim status As SEStatus = SEStatus.GeneralizerFailed
+					' Without regions left the model is neither generalized nor registered.
+					If model.IsEmpty Then
+						Remove(_active)
+						ActivateFirstSelection()
+						Return
+					End If
+					Dim status As SEStatus = SEStatus.ModelIsNotGeneralized
 					If Not model.IsGeneralized Then
 						status = engine.Learning.GeneralizeModel(model)
 						If status <> SEStatus.[OK] Then

@@ -477,7 +477,7 @@ Namespace Forms
 			Me.toolStripFrameControl.Dock = System.Windows.Forms.DockStyle.None
 			Me.toolStripFrameControl.Enabled = False
 			Me.toolStripFrameControl.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.toolStripButton4, Me.toolStripNudFrameNumber, Me.toolStripButton5, Me.toolStripButtonPlay, Me.toolStripButtonStop, Me.toolStripButtonMarkInvalid, Me.toolStripButtonReload})
-			Me.toolStripFrameControl.Location = New System.Drawing.Point(3, 25)
+			Me.toolStripFrameControl.Location = New System.Drawing.Point(556, 0)
 			Me.toolStripFrameControl.Name = "toolStripFrameControl"
 			Me.toolStripFrameControl.Size = New System.Drawing.Size(191, 26)
 			Me.toolStripFrameControl.TabIndex = 1
@@ -586,6 +586,7 @@ Namespace Forms
 			Me.Controls.Add(Me.statusStrip1)
 			Me.Controls.Add(Me.menuStrip1)
 			Me.Icon = DirectCast(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+			Me.KeyPreview = True
 			Me.MainMenuStrip = Me.menuStrip1
 			Me.Name = "MainForm"
 			Me.Text = "SentiSight Technology Sample"

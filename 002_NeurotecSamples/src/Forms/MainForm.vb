@@ -150,11 +150,14 @@ Namespace Forms
 			_engine.Learning.FeatureType = Options.Instance.LearningFeatureType
 			_engine.Learning.ShapeScalingLevel = Options.Instance.LearningShapeScalingLevel
 			_engine.Learning.ImageRescaleFactor = Options.Instance.LearningImageRescaleFactor
+			_engine.Learning.UseColorInformation = Options.Instance.LearningUseColorInformation
 
 			_engine.Recognition.UseTracking = Options.Instance.UseTracking
 			_engine.Recognition.FeatureType = Options.Instance.RecognitionFeatureType
 			_engine.Recognition.ShapeScalingLevel = Options.Instance.RecognitionShapeScalingLevel
 			_engine.Recognition.ImageRescaleFactor = Options.Instance.RecognitionImageRescaleFactor
+			_engine.Recognition.TrackingRecognitionPeriod = Options.Instance.TrackingRecognitionPeriod
+			_engine.Recognition.UseColorInformation = Options.Instance.RecognitionUseColorInformation
 
 			_engine.NumberOfThreads = Options.Instance.NumberOfThreads
 		End Sub
@@ -558,8 +561,8 @@ Namespace Forms
 				' second time.
 				_activeImage = activeImage
 				' The display is one-based. For example, index 2 of 10 images shows "(3 / 10)"
-				' followed by the image description.
-				Dim desc As String = String.Format("({0} / {1}) {2}", activeImage + 1, _imageLoader.ImageCount, _imageLoader.GetImageDescription(activeImage))
+				' followed by the message set above and the image description.
+				Dim desc As String = String.Format("({0} / {1}) {2} {3}", activeImage + 1, _imageLoader.ImageCount, toolStripStatusLabel1.Text, _imageLoader.GetImageDescription(activeImage))
 				toolStripStatusLabel1.Text = desc
 				toolStripNudFrameNumber.Value = activeImage + 1
 			Else
