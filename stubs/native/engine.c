@@ -27,7 +27,7 @@ static const struct
 	{ "RecFeatureType", NV_INT32, 1, 3, 3 },
 	{ "RecShapeScalingLevel", NV_INT32, 0, 32768, 2 },
 	{ "RecImageRescaleFactor", NV_DOUBLE, 0.01, 5, 1 },
-	{ "RecTrackingRecognitionPeriod", NV_INT32, 1, 10000, 25 },
+	{ "RecTrackingRecognitionPeriod", NV_INT32, 1, 32768, 25 },
 	{ "RecUseColorInformation", NV_BOOLEAN, 0, 1, 0 },
 	{ "AdaptingSep", NV_BOOLEAN, 0, 1, 0 },
 	{ "NumThreads", NV_INT32, 1, 1024, 1 },

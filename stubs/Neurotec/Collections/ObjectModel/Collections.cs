@@ -227,7 +227,8 @@ namespace Neurotec.Collections.ObjectModel
 	}
 
 	/// <summary>
-	/// A native array of the handles of the given objects (null entries stay null) for one call.
+	/// A native array of the handles of the given objects (null entries stay null) for one call;
+	/// no array (a null pointer) for null or no objects.
 	/// </summary>
 	public sealed class NObjectArray<T> : IDisposable where T : NObject
 	{
@@ -236,8 +237,8 @@ namespace Neurotec.Collections.ObjectModel
 		public NObjectArray(T[] objects)
 		{
 			_objects = objects;
-			if (objects == null) return;
-			Ptr = Marshal.AllocHGlobal(Math.Max(objects.Length, 1) * IntPtr.Size);
+			if (objects == null || objects.Length == 0) return;
+			Ptr = Marshal.AllocHGlobal(objects.Length * IntPtr.Size);
 			for (int i = 0; i < objects.Length; i++)
 				Marshal.WriteIntPtr(Ptr, i * IntPtr.Size, objects[i] == null ? IntPtr.Zero : objects[i].SafeHandle.DangerousGetHandle());
 		}
