@@ -146,5 +146,27 @@ namespace Neurotec.Samples.Tests
 				task.Dispose();
 			}
 		}
+
+		[Fact]
+		public void ClearingAFrameTakesItsLastRegionOutOfTheModel()
+		{
+			using (SEEngine engine = new SEEngine())
+			using (NImage first = Scene(40, 40), second = Scene(180, 130))
+			{
+				LearnTask task = new LearnTask(engine, 2, new Database());
+				string quality;
+				task.SetCurrentImage(0, first, out quality);
+				task.ObjectSelections.Add(new ObjectSelection(0, 0, ObjectSelection.ShapeFromPoints(new[] { new PointF(40, 40), new PointF(136, 40), new PointF(136, 104), new PointF(40, 104) }), true));
+				task.SetCurrentImage(1, second, out quality);
+				task.SetCurrentImage(0, first, out quality);
+				Assert.True(task.ObjectSelections[0].IsCommited);
+				task.ClearFrame();
+				Assert.True(task.Model.IsEmpty);
+				Assert.Empty(task.ObjectSelections);
+				Assert.True(task.ObjectSelections.IsInvalid);
+				Assert.Empty(engine.Recognition.GetModelIds());
+				task.Dispose();
+			}
+		}
 	}
 }

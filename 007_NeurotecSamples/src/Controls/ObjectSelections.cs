@@ -149,7 +149,7 @@ namespace Neurotec.Samples.Controls
 
 		/// <summary>
 		/// Only a committed outline touches the engine: recognition is re-registered under modelId
-		/// after the removal. Afterwards the first remaining outline becomes active.
+		/// after the removal if regions remain. Afterwards the first remaining outline becomes active.
 		/// </summary>
 		public void DeleteActiveSelection(SEEngine engine, SEModel model, object modelId)
         {
@@ -159,6 +159,13 @@ namespace Neurotec.Samples.Controls
                 {
                     engine.Recognition.RemoveModel(modelId);
                     engine.Learning.RemoveFromModel(model, _active.Id);
+                    // Without regions left the model is neither generalized nor registered.
+                    if (model.IsEmpty)
+                    {
+                        Remove(_active);
+                        ActivateFirstSelection();
+                        return;
+                    }
                     SEStatus status;
                     if (!model.IsGeneralized)
                     {
