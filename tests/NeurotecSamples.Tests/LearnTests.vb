@@ -60,8 +60,11 @@ Public Class LearnTests
 			Click(form, "toolStripButton5")
 			Dim task As LearnTask = DirectCast(Field(form, "_task"), LearnTask)
 			Assert.Single(task.ObjectSelections)
+			Dim redrawn As Integer = 0
+			AddHandler Box(form).Invalidated, Sub() redrawn += 1
 			Click(form, "toolStripButtonMarkInvalid")
 			Assert.Empty(task.ObjectSelections)
+			Assert.NotEqual(0, redrawn)
 			' An invalid frame is not filled again when it comes back.
 			Click(form, "toolStripButton5")
 			Click(form, "toolStripButton4")

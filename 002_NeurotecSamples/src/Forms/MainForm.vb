@@ -760,7 +760,7 @@ Namespace Forms
 				Return
 			Else
 				_task.ClearFrame()
-				Me.Invalidate()
+				objectSelectionBox1.Invalidate()
 			End If
 		End Sub
 
@@ -769,7 +769,7 @@ Namespace Forms
 				Return
 			Else
 				_task.ReloadFrame()
-				Me.Invalidate()
+				objectSelectionBox1.Invalidate()
 			End If
 		End Sub
 
