@@ -122,17 +122,20 @@ namespace Neurotec.Images
 			return image;
 		}
 
+		/// <summary>
+		/// A 32-bit copy (Mono draws 24-bit bitmaps larger than their view blank).
+		/// </summary>
 		public Bitmap ToBitmap()
 		{
 			int width = (int)Width, height = (int)Height;
-			Bitmap bitmap = new Bitmap(width, height, System.Drawing.Imaging.PixelFormat.Format24bppRgb);
-			BitmapData bits = bitmap.LockBits(new Rectangle(0, 0, width, height), ImageLockMode.WriteOnly, System.Drawing.Imaging.PixelFormat.Format24bppRgb);
+			Bitmap bitmap = new Bitmap(width, height, System.Drawing.Imaging.PixelFormat.Format32bppRgb);
+			BitmapData bits = bitmap.LockBits(new Rectangle(0, 0, width, height), ImageLockMode.WriteOnly, System.Drawing.Imaging.PixelFormat.Format32bppRgb);
 			try
 			{
-				byte[] row = new byte[width * 3];
+				byte[] row = new byte[width * 4];
 				for (int y = 0; y < height; y++)
 				{
-					ReadRow(y, row, 3, NRasterByteOrder.Bgr);
+					ReadRow(y, row, 4, NRasterByteOrder.Bgr);
 					Marshal.Copy(row, 0, new IntPtr(bits.Scan0.ToInt64() + (long)y * bits.Stride), row.Length);
 				}
 			}
