@@ -21,10 +21,21 @@ Friend Module Harness
 	Public ReadOnly Background As Color = Color.FromArgb(64, 96, 128)
 
 	''' <summary>
-	''' A new, empty folder under the temporary folder.
+	''' The run's folders lie in one folder under the temporary folder, emptied as a run starts.
+	''' </summary>
+	Private ReadOnly Root As String = EmptyRoot()
+
+	Private Function EmptyRoot() As String
+		Dim folder As String = Path.Combine(Path.GetTempPath(), "NeurotecSamples.Tests")
+		If Directory.Exists(folder) Then Directory.Delete(folder, True)
+		Return folder
+	End Function
+
+	''' <summary>
+	''' A new, empty folder of this run.
 	''' </summary>
 	Public Function NewFolder(name As String) As String
-		Dim folder As String = Path.Combine(Path.GetTempPath(), name & "-" & Guid.NewGuid().ToString("N"))
+		Dim folder As String = Path.Combine(Root, name & "-" & Guid.NewGuid().ToString("N"))
 		Directory.CreateDirectory(folder)
 		Return folder
 	End Function

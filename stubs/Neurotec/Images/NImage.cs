@@ -206,30 +206,24 @@ namespace Neurotec.Images
 			}
 		}
 
+		private uint[] GetSize()
+		{
+			int format;
+			uint width, height;
+			UIntPtr stride;
+			IntPtr data;
+			NResult.Check(NativeCore.NImageGetInfo(SafeHandle, out format, out width, out height, out stride, out data));
+			return new[] { width, height };
+		}
+
 		public uint Width
 		{
-			get
-			{
-				int format;
-				uint width, height;
-				UIntPtr stride;
-				IntPtr data;
-				NResult.Check(NativeCore.NImageGetInfo(SafeHandle, out format, out width, out height, out stride, out data));
-				return width;
-			}
+			get { return GetSize()[0]; }
 		}
 
 		public uint Height
 		{
-			get
-			{
-				int format;
-				uint width, height;
-				UIntPtr stride;
-				IntPtr data;
-				NResult.Check(NativeCore.NImageGetInfo(SafeHandle, out format, out width, out height, out stride, out data));
-				return height;
-			}
+			get { return GetSize()[1]; }
 		}
 
 		public NPixelFormat PixelFormat
@@ -242,14 +236,20 @@ namespace Neurotec.Images
 			}
 		}
 
+		private float GetResolution(out float vertResolution, out bool isAspectRatio)
+		{
+			float horzResolution;
+			NResult.Check(NativeCore.NImageGetResolution(SafeHandle, out horzResolution, out vertResolution, out isAspectRatio));
+			return horzResolution;
+		}
+
 		public float HorzResolution
 		{
 			get
 			{
-				float horzResolution, vertResolution;
+				float vertResolution;
 				bool isAspectRatio;
-				NResult.Check(NativeCore.NImageGetResolution(SafeHandle, out horzResolution, out vertResolution, out isAspectRatio));
-				return horzResolution;
+				return GetResolution(out vertResolution, out isAspectRatio);
 			}
 		}
 
@@ -257,9 +257,9 @@ namespace Neurotec.Images
 		{
 			get
 			{
-				float horzResolution, vertResolution;
+				float vertResolution;
 				bool isAspectRatio;
-				NResult.Check(NativeCore.NImageGetResolution(SafeHandle, out horzResolution, out vertResolution, out isAspectRatio));
+				GetResolution(out vertResolution, out isAspectRatio);
 				return vertResolution;
 			}
 		}
@@ -268,9 +268,9 @@ namespace Neurotec.Images
 		{
 			get
 			{
-				float horzResolution, vertResolution;
+				float vertResolution;
 				bool isAspectRatio;
-				NResult.Check(NativeCore.NImageGetResolution(SafeHandle, out horzResolution, out vertResolution, out isAspectRatio));
+				GetResolution(out vertResolution, out isAspectRatio);
 				return isAspectRatio;
 			}
 		}
