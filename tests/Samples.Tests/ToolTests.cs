@@ -50,5 +50,32 @@ namespace Neurotec.Samples.Tests
 				Assert.Equal(new PointF(140, 130), selection.GetCenter());
 			}
 		}
+
+		private class ClickBox : ObjectSelectionBox
+		{
+			public void Click(int x, int y)
+			{
+				OnMouseDown(Mouse(MouseButtons.Left, x, y));
+				OnMouseUp(Mouse(MouseButtons.Left, x, y));
+			}
+		}
+
+		[Fact]
+		public void TransformToolClickThroughTheBoxActivatesTheSelectionHit()
+		{
+			using (ClickBox box = new ClickBox { Size = new Size(200, 200) })
+			using (Bitmap image = new Bitmap(200, 200))
+			{
+				ObjectSelections selections = new ObjectSelections();
+				foreach (int left in new[] { 10, 110 })
+					selections.Add(new ObjectSelection(0, 0, ObjectSelection.ShapeFromPoints(new[] { new PointF(left, 10), new PointF(left + 60, 10), new PointF(left + 60, 70), new PointF(left, 70) }), true));
+				selections.Active = selections[0];
+				box.SetImage(image);
+				box.SetObjectSelections(selections);
+				box.Tool = new TransformTool(box);
+				box.Click(140, 40);
+				Assert.Same(selections[1], selections.Active);
+			}
+		}
 	}
 }

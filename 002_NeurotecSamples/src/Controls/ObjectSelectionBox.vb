@@ -129,6 +129,10 @@ Namespace Controls
 			_tool.OnMouseMove(Me, TransformMouseEvents(e))
 		End Sub
 
+		Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+			_tool.OnMouseUp(Me, TransformMouseEvents(e))
+		End Sub
+
 		Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
 			_tool.OnKeyDown(Me, e)
 		End Sub
