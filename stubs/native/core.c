@@ -285,10 +285,9 @@ N_API int NBufferCreateFromMemory(void *ptr, size_t size, int owns, NObj **buffe
 
 N_API int NBufferGet(NObj *obj, void **ptr, size_t *size)
 {
-	if (!n_is(obj, &NBufferType))
-		return n_error(N_E_ARGUMENT, "not a buffer");
-	*ptr = ((NBufferObj *)obj)->data;
-	*size = ((NBufferObj *)obj)->size;
+	N_GET(NBufferObj, buffer, obj, NBufferType, "not a buffer");
+	*ptr = buffer->data;
+	*size = buffer->size;
 	return N_OK;
 }
 
@@ -377,9 +376,7 @@ N_API int NImageCreate(int format, uint32_t width, uint32_t height, NObj **image
 
 N_API int NImageGetInfo(NObj *obj, int *format, uint32_t *width, uint32_t *height, size_t *stride, void **data)
 {
-	NImageObj *image = (NImageObj *)obj;
-	if (!n_is(obj, &NImageType))
-		return n_error(N_E_ARGUMENT, "not an image");
+	N_GET(NImageObj, image, obj, NImageType, "not an image");
 	*format = image->format;
 	*width = image->width;
 	*height = image->height;
@@ -390,9 +387,7 @@ N_API int NImageGetInfo(NObj *obj, int *format, uint32_t *width, uint32_t *heigh
 
 N_API int NImageGetResolution(NObj *obj, float *hres, float *vres, int *aspect)
 {
-	NImageObj *image = (NImageObj *)obj;
-	if (!n_is(obj, &NImageType))
-		return n_error(N_E_ARGUMENT, "not an image");
+	N_GET(NImageObj, image, obj, NImageType, "not an image");
 	*hres = image->hres;
 	*vres = image->vres;
 	*aspect = image->aspect;
@@ -401,9 +396,7 @@ N_API int NImageGetResolution(NObj *obj, float *hres, float *vres, int *aspect)
 
 N_API int NImageSetResolution(NObj *obj, float hres, float vres, int aspect)
 {
-	NImageObj *image = (NImageObj *)obj;
-	if (!n_is(obj, &NImageType))
-		return n_error(N_E_ARGUMENT, "not an image");
+	N_GET(NImageObj, image, obj, NImageType, "not an image");
 	image->hres = hres;
 	image->vres = vres;
 	image->aspect = aspect;

@@ -102,6 +102,12 @@ typedef struct
 		return N_OK; \
 	}
 
+/* Declares name as obj seen as Type, or returns an argument error when obj is not of the type info. */
+#define N_GET(Type, name, obj, info, message) \
+	Type *name = (Type *)(obj); \
+	if (!n_is(obj, &info)) \
+		return n_error(N_E_ARGUMENT, message)
+
 extern const NTypeInfo NTypeType, NValueType, NBufferType, NImageType, NModuleType, SEShapeType;
 
 int n_error(int code, const char *message);
@@ -116,6 +122,7 @@ int n_value_equals(const NValueObj *a, const NValueObj *b);
 int n_value_int(const NObj *value, int64_t *result);
 int n_value_double(const NObj *value, double *result);
 NBufferObj *n_buffer_new(size_t size);
+int NBufferGet(NObj *obj, void **ptr, size_t *size);
 NImageObj *n_image_new(int format, uint32_t width, uint32_t height);
 int n_image_bpp(int format);
 /* A grayscale copy of any image, one byte a pixel, width * height bytes. */

@@ -81,20 +81,16 @@ int se_model_add_region(SEModelObj *model, SERegion *region);
 void se_region_free(SERegion *region);
 int se_region_copy(SERegion *dst, const SERegion *src);
 
-#define GET_ENGINE(obj) \
-	SEEngineObj *engine = (SEEngineObj *)(obj); \
-	if (!n_is(obj, &SEEngineType)) \
-		return n_error(N_E_ARGUMENT, "not an engine")
-#define GET_MODEL(obj) \
-	SEModelObj *model = (SEModelObj *)(obj); \
-	if (!n_is(obj, &SEModelType)) \
-		return n_error(N_E_ARGUMENT, "not a model")
+#define GET_ENGINE(obj) N_GET(SEEngineObj, engine, obj, SEEngineType, "not an engine")
+#define GET_MODEL(obj) N_GET(SEModelObj, model, obj, SEModelType, "not a model")
 
 /* Image helpers of learn.c that recognition and separation share. */
 /* A resampled copy of a float image whose rows lie stride values apart: area average when shrinking, linear when growing. */
 float *se_resample(const float *src, int sw, int sh, size_t stride, int dw, int dh);
 /* The edge strength of each pixel (sum of the central differences). */
 float *se_gradient(const float *src, int w, int h);
+/* Count bytes as floats. */
+float *se_bytes_float(const uint8_t *bytes, size_t count);
 /* The image's grey levels as floats, width * height values. */
 float *se_gray_float(const NImageObj *image);
 /* The colour histogram bin of a pixel: two bits of each of red, green and blue. */

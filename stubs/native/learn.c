@@ -76,14 +76,20 @@ float *se_gradient(const float *src, int w, int h)
 	return dst;
 }
 
-float *se_gray_float(const NImageObj *image)
+float *se_bytes_float(const uint8_t *bytes, size_t count)
 {
-	size_t count = (size_t)image->width * image->height, i;
-	uint8_t *gray = n_image_gray(image);
-	float *result = gray ? malloc(count * sizeof(float) + 1) : NULL;
+	float *result = malloc(count * sizeof(float) + 1);
+	size_t i;
 	if (result)
 		for (i = 0; i < count; i++)
-			result[i] = gray[i];
+			result[i] = bytes[i];
+	return result;
+}
+
+float *se_gray_float(const NImageObj *image)
+{
+	uint8_t *gray = n_image_gray(image);
+	float *result = gray ? se_bytes_float(gray, (size_t)image->width * image->height) : NULL;
 	free(gray);
 	return result;
 }
@@ -428,15 +434,10 @@ N_API int SELrnRemoveFromModel(NObj *hEngine, NObj *hModel, uint32_t refId)
 static double region_similarity(const SERegion *a, const SERegion *b)
 {
 	size_t count = (size_t)b->width * b->height, i;
-	float *levels = malloc(count * sizeof(float) + 1), *mask = malloc(count * sizeof(float) + 1), *bl = NULL, *bm = NULL;
+	float *levels = se_bytes_float(b->gray, count), *mask = se_bytes_float(b->mask, count), *bl = NULL, *bm = NULL;
 	double n = 0, sa = 0, sb = 0, saa = 0, sbb = 0, sab = 0, va, vb, result = 0;
 	if (levels && mask)
 	{
-		for (i = 0; i < count; i++)
-		{
-			levels[i] = b->gray[i];
-			mask[i] = b->mask[i];
-		}
 		bl = se_resample(levels, b->width, b->height, b->width, a->width, a->height);
 		bm = se_resample(mask, b->width, b->height, b->width, a->width, a->height);
 	}

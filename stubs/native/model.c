@@ -267,11 +267,13 @@ N_API int SEModelLoadFromMemoryEx(NObj *obj, const uint8_t *buffer, size_t size,
 
 N_API int SEModelLoadFromMemoryN(NObj *obj, NObj *buffer, uint32_t flags, size_t *used)
 {
+	void *data;
+	size_t size;
 	GET_MODEL(obj);
 	(void)flags;
-	if (!n_is(buffer, &NBufferType))
-		return n_error(N_E_ARGUMENT, "not a buffer");
-	return model_load(model, ((NBufferObj *)buffer)->data, ((NBufferObj *)buffer)->size, used);
+	if (NBufferGet(buffer, &data, &size) < 0)
+		return N_E_ARGUMENT;
+	return model_load(model, data, size, used);
 }
 
 N_API int SEModelSaveToMemoryN(NObj *obj, uint32_t flags, NObj **buffer)

@@ -145,20 +145,13 @@ static void rec_region_free(RecRegion *r)
 
 static int rec_region_init(RecRegion *r, const SERegion *region)
 {
-	size_t count = (size_t)region->width * region->height, i;
-	float *gray = malloc(count * sizeof(float) + 1), *mask = malloc(count * sizeof(float) + 1), *half_gray = NULL, *half_mask = NULL;
+	size_t count = (size_t)region->width * region->height;
+	float *gray = se_bytes_float(region->gray, count), *mask = se_bytes_float(region->mask, count), *half_gray = NULL, *half_mask = NULL;
 	int result;
 	memset(r, 0, sizeof(*r));
 	result = gray && mask ? se_region_copy(&r->region, region) : n_error(N_E_OUT_OF_MEMORY, "out of memory");
 	if (result >= 0)
-	{
-		for (i = 0; i < count; i++)
-		{
-			gray[i] = region->gray[i];
-			mask[i] = region->mask[i];
-		}
 		result = template_init(&r->fine, gray, mask, region->width, region->height);
-	}
 	if (result >= 0 && region->width >= 8 && region->height >= 8)
 	{
 		half_gray = se_resample(gray, region->width, region->height, region->width, region->width / 2, region->height / 2);
@@ -884,10 +877,7 @@ TRACKING_GETTER(SERecGetTrackingImageResolutionIsAspectRatio, int, aspect)
 
 /* Recognition details */
 
-#define GET_DETAILS(obj) \
-	SEDetailsObj *details = (SEDetailsObj *)(obj); \
-	if (!n_is(obj, &SEDetailsType)) \
-		return n_error(N_E_ARGUMENT, "not recognition details")
+#define GET_DETAILS(obj) N_GET(SEDetailsObj, details, obj, SEDetailsType, "not recognition details")
 #define CHECK_TRANSFORM_TYPE(type) \
 	if ((type) < 0 || (type) > 3) \
 		return n_error(N_E_ARGUMENT_OUT_OF_RANGE, "unknown transform type")

@@ -254,6 +254,15 @@ static int load_model(SEEngineObj *engine, const uint8_t *data, size_t size, int
 	return state ? N_OK : n_error(N_E_OUT_OF_MEMORY, "out of memory");
 }
 
+/* Loads a buffer's bytes into the object (holder 0) or holder (holder 1) model. */
+static int load_buffer(SEEngineObj *engine, NObj *hBuffer, int holder, size_t *used)
+{
+	void *data;
+	size_t size;
+	int result = NBufferGet(hBuffer, &data, &size);
+	return result < 0 ? result : load_model(engine, data, size, holder, used);
+}
+
 N_API int SESepGetObjectModelSizeEx(NObj *hEngine, uint32_t flags, size_t *size)
 {
 	GET_ENGINE(hEngine);
@@ -274,9 +283,7 @@ N_API int SESepLoadObjectModelFromMemoryN(NObj *hEngine, NObj *hBuffer, uint32_t
 {
 	GET_ENGINE(hEngine);
 	(void)flags;
-	if (!n_is(hBuffer, &NBufferType))
-		return n_error(N_E_ARGUMENT, "not a buffer");
-	return load_model(engine, ((NBufferObj *)hBuffer)->data, ((NBufferObj *)hBuffer)->size, 0, size);
+	return load_buffer(engine, hBuffer, 0, size);
 }
 
 N_API int SESepLoadHolderModelFromMemoryEx(NObj *hEngine, const uint8_t *buffer, size_t bufferSize, uint32_t flags, size_t *size)
@@ -290,24 +297,24 @@ N_API int SESepLoadHolderModelFromMemoryN(NObj *hEngine, NObj *hBuffer, uint32_t
 {
 	GET_ENGINE(hEngine);
 	(void)flags;
-	if (!n_is(hBuffer, &NBufferType))
-		return n_error(N_E_ARGUMENT, "not a buffer");
-	return load_model(engine, ((NBufferObj *)hBuffer)->data, ((NBufferObj *)hBuffer)->size, 1, size);
+	return load_buffer(engine, hBuffer, 1, size);
 }
 
 N_API int SESepSaveObjectModelToMemoryDstN(NObj *hEngine, NObj *hBuffer, uint32_t flags, size_t *size)
 {
 	SepState *state;
+	void *data;
+	size_t capacity;
 	GET_ENGINE(hEngine);
 	(void)flags;
-	if (!n_is(hBuffer, &NBufferType))
-		return n_error(N_E_ARGUMENT, "not a buffer");
-	if (((NBufferObj *)hBuffer)->size < SEP_MODEL_SIZE)
+	if (NBufferGet(hBuffer, &data, &capacity) < 0)
+		return N_E_ARGUMENT;
+	if (capacity < SEP_MODEL_SIZE)
 		return n_error(N_E_ARGUMENT, "the buffer is too small for the object model");
 	pthread_mutex_lock(&engine->lock);
 	state = sep_state(engine);
 	if (state)
-		model_write(state, ((NBufferObj *)hBuffer)->data);
+		model_write(state, data);
 	pthread_mutex_unlock(&engine->lock);
 	*size = SEP_MODEL_SIZE;
 	return state ? N_OK : n_error(N_E_OUT_OF_MEMORY, "out of memory");

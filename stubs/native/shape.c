@@ -169,10 +169,7 @@ static void shape_transform(SEShapeObj *shape, double angle, double scale, Point
 	}
 }
 
-#define GET_SHAPE(obj) \
-	SEShapeObj *shape = (SEShapeObj *)(obj); \
-	if (!n_is(obj, &SEShapeType)) \
-		return n_error(N_E_ARGUMENT, "not a shape")
+#define GET_SHAPE(obj) N_GET(SEShapeObj, shape, obj, SEShapeType, "not a shape")
 #define CHECK_UNLOCKED() \
 	if (shape->locked) \
 		return n_error(N_E_INVALID_OPERATION, "shape is locked")
