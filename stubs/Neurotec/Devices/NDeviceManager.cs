@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Drawing;
 using System.IO;
+using Neurotec.Images;
 using Neurotec.Media;
 
 namespace Neurotec.Devices
@@ -17,8 +18,6 @@ namespace Neurotec.Devices
 
 	public sealed class NDeviceManager
 	{
-		private static readonly string[] ImageExtensions = { ".bmp", ".jpg", ".jpeg", ".png", ".gif", ".tif", ".tiff" };
-
 		private ReadOnlyCollection<NCamera> _devices = new ReadOnlyCollection<NCamera>(new NCamera[0]);
 
 		/// <summary>
@@ -49,13 +48,14 @@ namespace Neurotec.Devices
 			string folders = Environment.GetEnvironmentVariable("STUB_CAMERAS");
 			if ((DeviceTypes & NDeviceType.Camera) != 0 && !string.IsNullOrEmpty(folders))
 			{
+				string[] masks = NImages.GetOpenFileFilter().Split(';');
 				foreach (string folder in folders.Split(new[] { ':' }, StringSplitOptions.RemoveEmptyEntries))
 				{
 					if (!Directory.Exists(folder)) continue;
 					List<string> files = new List<string>();
 					foreach (string file in Directory.GetFiles(folder))
 					{
-						if (Array.IndexOf(ImageExtensions, Path.GetExtension(file).ToLowerInvariant()) >= 0) files.Add(file);
+						if (Array.IndexOf(masks, "*" + Path.GetExtension(file).ToLowerInvariant()) >= 0) files.Add(file);
 					}
 					if (files.Count == 0) continue;
 					files.Sort(StringComparer.Ordinal);
