@@ -14,21 +14,8 @@ using Xunit;
 
 namespace Neurotec.Samples.Tests
 {
-	public class SourceTests : IDisposable
+	public class SourceTests : DataFolder
 	{
-		private readonly string _folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "samples" + Guid.NewGuid().ToString("N"))).FullName;
-
-		public SourceTests()
-		{
-			// Utils keeps the database under the user's local data folder.
-			Environment.SetEnvironmentVariable("XDG_DATA_HOME", _folder);
-		}
-
-		public void Dispose()
-		{
-			Directory.Delete(_folder, true);
-		}
-
 		internal static Bitmap Picture(int width, int height, Color color)
 		{
 			Bitmap bitmap = new Bitmap(width, height);

@@ -14,20 +14,8 @@ using Xunit;
 
 namespace Neurotec.Samples.Tests
 {
-	public class TaskTests : IDisposable
+	public class TaskTests : DataFolder
 	{
-		private readonly string _folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "tasks" + Guid.NewGuid().ToString("N"))).FullName;
-
-		public TaskTests()
-		{
-			Environment.SetEnvironmentVariable("XDG_DATA_HOME", _folder);
-		}
-
-		public void Dispose()
-		{
-			Directory.Delete(_folder, true);
-		}
-
 		/// <summary>
 		/// A textured patch (96 x 64) at the given place on a background of another texture.
 		/// </summary>

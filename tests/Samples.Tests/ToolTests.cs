@@ -53,7 +53,7 @@ namespace Neurotec.Samples.Tests
 
 		private class ClickBox : ObjectSelectionBox
 		{
-			public void Click(int x, int y)
+			public void ClickAt(int x, int y)
 			{
 				OnMouseDown(Mouse(MouseButtons.Left, x, y));
 				OnMouseUp(Mouse(MouseButtons.Left, x, y));
@@ -73,7 +73,7 @@ namespace Neurotec.Samples.Tests
 				box.SetImage(image);
 				box.SetObjectSelections(selections);
 				box.Tool = new TransformTool(box);
-				box.Click(140, 40);
+				box.ClickAt(140, 40);
 				Assert.Same(selections[1], selections.Active);
 			}
 		}
