@@ -132,12 +132,7 @@ namespace Neurotec.Images
 			BitmapData bits = bitmap.LockBits(new Rectangle(0, 0, width, height), ImageLockMode.WriteOnly, System.Drawing.Imaging.PixelFormat.Format32bppRgb);
 			try
 			{
-				byte[] row = new byte[width * 4];
-				for (int y = 0; y < height; y++)
-				{
-					ReadRow(y, row, 4, NRasterByteOrder.Bgr);
-					Marshal.Copy(row, 0, new IntPtr(bits.Scan0.ToInt64() + (long)y * bits.Stride), row.Length);
-				}
+				ReadRows(height, 4, NRasterByteOrder.Bgr, (y, row) => Marshal.Copy(row, 0, new IntPtr(bits.Scan0.ToInt64() + (long)y * bits.Stride), row.Length));
 			}
 			finally
 			{
@@ -160,13 +155,8 @@ namespace Neurotec.Images
 			long columns = Math.Min(Width, Math.Max(0, (long)width - left)), rows = Math.Min(Height, Math.Max(0, (long)height - top));
 			if (stride < width * bytesPerPixel || (height > 0 && (height - 1) * stride + width * bytesPerPixel > buffer.Size))
 				throw new ArgumentException("The buffer is too small for the image");
-			byte[] row = new byte[Width * bytesPerPixel];
 			IntPtr target = buffer.Ptr;
-			for (int y = 0; y < rows; y++)
-			{
-				ReadRow(y, row, bytesPerPixel, byteOrder);
-				Marshal.Copy(row, 0, new IntPtr(target.ToInt64() + (top + y) * stride + left * bytesPerPixel), (int)columns * bytesPerPixel);
-			}
+			ReadRows(rows, bytesPerPixel, byteOrder, (y, row) => Marshal.Copy(row, 0, new IntPtr(target.ToInt64() + (top + y) * stride + left * bytesPerPixel), (int)columns * bytesPerPixel));
 		}
 
 		private IntPtr GetPixels(out int format, out int stride)
@@ -180,29 +170,34 @@ namespace Neurotec.Images
 		}
 
 		/// <summary>
-		/// Reads one row converted to 1 (gray), 3 or 4 bytes a pixel, colours in the given order.
+		/// Hands each of the first rows on to write, converted to 1 (gray), 3 or 4 bytes a pixel, colours
+		/// in the given order; the row array is reused from row to row.
 		/// </summary>
-		private void ReadRow(int y, byte[] row, int bytesPerPixel, NRasterByteOrder byteOrder)
+		private void ReadRows(long rows, int bytesPerPixel, NRasterByteOrder byteOrder, Action<int, byte[]> write)
 		{
 			int format, stride;
 			IntPtr data = GetPixels(out format, out stride);
 			int sourceBytes = format == 1 ? 1 : format == 2 ? 3 : 4, width = (int)Width;
-			byte[] source = new byte[width * sourceBytes];
-			Marshal.Copy(new IntPtr(data.ToInt64() + (long)y * stride), source, 0, source.Length);
-			for (int x = 0; x < width; x++)
+			byte[] source = new byte[width * sourceBytes], row = new byte[width * bytesPerPixel];
+			for (int y = 0; y < rows; y++)
 			{
-				int s = x * sourceBytes, t = x * bytesPerPixel;
-				byte red = source[s], green = sourceBytes == 1 ? red : source[s + 1], blue = sourceBytes == 1 ? red : source[s + 2];
-				byte alpha = sourceBytes == 4 ? source[s + 3] : (byte)255;
-				if (bytesPerPixel == 1)
+				Marshal.Copy(new IntPtr(data.ToInt64() + (long)y * stride), source, 0, source.Length);
+				for (int x = 0; x < width; x++)
 				{
-					row[t] = (byte)((red * 77 + green * 150 + blue * 29) >> 8);
-					continue;
+					int s = x * sourceBytes, t = x * bytesPerPixel;
+					byte red = source[s], green = sourceBytes == 1 ? red : source[s + 1], blue = sourceBytes == 1 ? red : source[s + 2];
+					byte alpha = sourceBytes == 4 ? source[s + 3] : (byte)255;
+					if (bytesPerPixel == 1)
+					{
+						row[t] = (byte)((red * 77 + green * 150 + blue * 29) >> 8);
+						continue;
+					}
+					row[t] = byteOrder == NRasterByteOrder.Bgr ? blue : red;
+					row[t + 1] = green;
+					row[t + 2] = byteOrder == NRasterByteOrder.Bgr ? red : blue;
+					if (bytesPerPixel == 4) row[t + 3] = alpha;
 				}
-				row[t] = byteOrder == NRasterByteOrder.Bgr ? blue : red;
-				row[t + 1] = green;
-				row[t + 2] = byteOrder == NRasterByteOrder.Bgr ? red : blue;
-				if (bytesPerPixel == 4) row[t + 3] = alpha;
+				write(y, row);
 			}
 		}
 
