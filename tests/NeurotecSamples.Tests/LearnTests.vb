@@ -113,7 +113,6 @@ Public Class LearnTests
 			Box(form).Tool.OnKeyDown(Box(form), New KeyEventArgs(Keys.Delete))
 			Assert.Equal(4, selection.GetTransformPoints().Length)
 
-			Click(form, "toolStripButtonTransform")
 			Dim tool As Tool = Box(form).Tool
 			Dim drag = Sub(fromX As Integer, fromY As Integer, toX As Integer, toY As Integer)
 				tool.OnMouseDown(Box(form), New MouseEventArgs(MouseButtons.Left, 1, fromX, fromY, 0))
@@ -121,6 +120,13 @@ Public Class LearnTests
 				tool.OnMouseMove(Box(form), New MouseEventArgs(MouseButtons.Left, 1, toX, toY, 0))
 				tool.OnMouseUp(Box(form), New MouseEventArgs(MouseButtons.Left, 1, toX, toY, 0))
 			End Sub
+			' The create/edit tool drags a corner by the pointer's moves, and back.
+			drag(50, 50, 40, 35)
+			Assert.Equal(New PointF(40, 35), selection.GetTransformPoints()(0))
+			drag(40, 35, 50, 50)
+
+			Click(form, "toolStripButtonTransform")
+			tool = Box(form).Tool
 			drag(100, 100, 130, 110)
 			Assert.Equal(New PointF(130, 110), selection.GetCenter())
 			' A corner drag scales about the centre: (80, 60) is 50·√2 from it, (60, 40) twice that.

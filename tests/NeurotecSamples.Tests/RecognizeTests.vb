@@ -22,7 +22,7 @@ Public Class RecognizeTests
 		Dim video As String = Harness.Video(Path.Combine(NewFolder("video"), "scenes.avi"), New Point(100, 100), New Point(20, 20))
 		Using form = NewForm()
 			Learn(form, "cup", files(0))
-			Using answers As New Dialogs(Dialogs.Choose(files(1)), Dialogs.Choose(folder), Dialogs.Choose(video))
+			Using answers As New Dialogs(Dialogs.Choose(files(1)), Dialogs.Choose(video), Dialogs.Choose(folder))
 				Click(form, "toolStripButtonRecognize")
 				Assert.IsType(Of RecognizeTask)(Field(form, "_task"))
 				Assert.StartsWith("(1 / 1) Found 1 object(s)", Status(form))
@@ -33,14 +33,16 @@ Public Class RecognizeTests
 				list.SetItemChecked(0, True)
 				Assert.Matches("^cup \((9\d|100)\)$", Details(form))
 
+				' The single image left Next disabled; the video's frames enable it again.
+				Source(form, 2)
+				Click(form, "toolStripButtonRecognize")
+				Assert.StartsWith("(1 / 2) Found 1 object(s)", Status(form))
+				Assert.True(DirectCast(Field(form, "toolStripButton5"), ToolStripItem).Enabled)
 				Source(form, 1)
 				Click(form, "toolStripButtonRecognize")
 				Click(form, "toolStripButton5")
 				Assert.StartsWith("(2 / 2) Found 1 object(s)", Status(form))
-				Source(form, 2)
-				Click(form, "toolStripButtonRecognize")
-				Assert.StartsWith("(1 / 2) Found 1 object(s)", Status(form))
-				Assert.Equal({"Open", "Browse For Folder", "Open"}, answers.Said)
+				Assert.Equal({"Open", "Open", "Browse For Folder"}, answers.Said)
 			End Using
 		End Using
 	End Sub

@@ -63,6 +63,27 @@ Namespace Controls
 			End If
 		End Sub
 
+		Public Overrides Sub OnMouseMove(c As Control, e As MouseEventArgs)
+			Dim viewPt As New PointF(e.Location.X, e.Location.Y)
+			If e.Button <> MouseButtons.None Then
+				' Moves the picked corner by the move since the last event.
+				If _objectSelection IsNot Nothing Then
+					_objectSelection.TransformPoint(_transformPointIndex, viewPt.X - _startPt.X, viewPt.Y - _startPt.Y)
+					_startPt = viewPt
+					ObjectSelectionBox.Invalidate()
+				End If
+			Else
+				' Hovering only sets the cursor and the end of the line to the pointer.
+				If WouldDragTransformPoint(viewPt) Then
+					ObjectSelectionBox.Cursor = _sizeCursor
+				Else
+					ObjectSelectionBox.Cursor = _moveCursor
+				End If
+				_hoverPos = viewPt
+				ObjectSelectionBox.Invalidate()
+			End If
+		End Sub
+
 		Public Overrides Sub OnMouseDoubleClick(c As Control, e As MouseEventArgs)
 			If e.Button <> MouseButtons.Left Then
 				Return

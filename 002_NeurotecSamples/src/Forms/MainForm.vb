@@ -647,6 +647,7 @@ Namespace Forms
 					Return False
 				End If
 				SetNavigationControlsEnabled(True)
+				SetNavigationButtons()
 				Return True
 			ElseIf newId = DataSource.Camera Then
 				' The camera branch always returns False. The task is started later from
