@@ -138,6 +138,9 @@ Public Class LearnTests
 			Dim corner As PointF = selection.GetTransformPoints()(0)
 			Assert.Equal(230, corner.X, 1)
 			Assert.Equal(10, corner.Y, 1)
+			' With no active selection a click picks the one it hits.
+			DirectCast(Field(form, "_task"), LearnTask).ObjectSelections.Active = Nothing
+			drag(130, 110, 130, 110)
 
 			Click(form, "toolStripButtonPan")
 			Assert.Equal(Cursors.Hand, Box(form).Cursor)

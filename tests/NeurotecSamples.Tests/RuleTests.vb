@@ -63,11 +63,25 @@ Public Class RuleTests
 			Assert.Equal({disc}, selections)
 			Assert.InRange(model.GetQuality(disc.Id), 1, 100)
 
-			' Without the last region the model is left empty and out of recognition.
+			' Without the last region, edited since its commit, the model is left empty and out of recognition.
+			disc.Translate(3, 0)
 			selections.DeleteActiveSelection(engine, model, engine)
 			Assert.Empty(selections)
 			Assert.True(model.IsEmpty)
 			Assert.Empty(engine.Recognition.GetModelIds())
+		End Using
+	End Sub
+
+	<Fact>
+	Public Sub MovingToAFrameWithoutImageCommitsTheFrameLeft()
+		Using engine As New SEEngine(), bitmap As Bitmap = Scene(60, 50), image As NImage = NImage.FromBitmap(bitmap)
+			Dim task As LearnTask = DirectCast(Activator.CreateInstance(GetType(LearnTask), engine, 2, Nothing), LearnTask)
+			Dim quality As String = Nothing
+			task.SetCurrentImage(0, image, quality)
+			task.ObjectSelections.Add(Region(55, 45, 90))
+			task.SetCurrentImage(1, Nothing, quality)
+			Assert.Matches("^\d+$", quality)
+			task.Dispose()
 		End Using
 	End Sub
 

@@ -132,6 +132,7 @@ Namespace Controls
 					prev = pt
 				Next
 				g.DrawPath(pen, path)
+				path.Dispose()
 			End If
 
 			Dim dPt As PointF = New PointF()
@@ -149,6 +150,7 @@ Namespace Controls
 			If hasPoint Then
 				g.DrawEllipse(pen, dPt.X - d, dPt.Y - d, d * 2 + 1, d * 2 + 1)
 			End If
+			pen.Dispose()
 		End Sub
 
 		Public Overrides Sub Activate(objectSelections As ObjectSelections)

@@ -54,11 +54,11 @@ Namespace Controls
 
 		''' <summary>
 		''' True once CheckAddToModel has taken the pending add, or when the selection was created
-		''' with needsAdd False.
+		''' with needsAdd False; still true after an edit, while its old region waits for removal.
 		''' </summary>
 		Public ReadOnly Property IsCommited() As Boolean
 			Get
-				Return Not _needsAdd
+				Return Not _needsAdd OrElse _needsRemove
 			End Get
 		End Property
 
@@ -183,6 +183,7 @@ Namespace Controls
                         lastPoint = points(i)
                     Next
                     g.DrawPath(pen, path)
+                    path.Dispose()
                     ' Draw little rectangles around the vertexes
                     path = New GraphicsPath()
                     For i As Integer = 0 To points.Length - 1
@@ -191,6 +192,7 @@ Namespace Controls
                         path.AddRectangle(New RectangleF(points(i).X - 3, points(i).Y - 3, 7, 7))
                     Next
                     g.DrawPath(regularPen, path)
+                    path.Dispose()
                 End If
                 If Not [String].IsNullOrEmpty(_details) Then
                     Dim font As New Font(FontFamily.GenericSansSerif, 8)
@@ -203,6 +205,7 @@ Namespace Controls
                     ' The black copy, offset by one pixel, acts as a shadow behind the light text.
                     g.DrawString(_details, font, Brushes.Black, location.X + 1, location.Y + 1)
                     g.DrawString(_details, font, Brushes.FloralWhite, location)
+                    font.Dispose()
                 End If
             End Using
 		End Sub

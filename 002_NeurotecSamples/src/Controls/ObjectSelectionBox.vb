@@ -112,6 +112,7 @@ Namespace Controls
 			transform.Multiply(GetScrollTransformation())
 			transform.Invert()
 			transform.TransformPoints(point)
+			transform.Dispose()
 			Return New MouseEventArgs(e.Button, e.Clicks, point(0).X, point(0).Y, e.Delta)
 		End Function
 

@@ -72,6 +72,8 @@ Namespace Controls
 			End If
 			Dim transformPointIndex As Integer
 			_transformation = GetTransformAtPoint(e.Location, transformPointIndex)
+			' Reset on every press so that mouse-up can tell a click from a drag.
+			_changeCounter = 0
 			If _transformation <> Transformation.None Then
 				Dim sel = _objectSelections.Active
 				_startPosition = e.Location
@@ -82,8 +84,6 @@ Namespace Controls
 					_cursorAngle = Math.Atan2(_startPosition.Y - _center.Y, _startPosition.X - _center.X)
 				ElseIf _transformation = Transformation.Size Then
 				End If
-				' Reset on every press so that mouse-up can tell a click from a drag.
-				_changeCounter = 0
 			End If
 		End Sub
 
@@ -151,7 +151,8 @@ Namespace Controls
 				Return
 			End If
 
-            If _transformation <> Transformation.None Then
+            ' With no active selection a click picks one.
+            If _transformation <> Transformation.None OrElse _objectSelections.Active Is Nothing Then
                 ' Two or more move steps count as a drag, and the active selection stays as it is.
                 If _changeCounter >= 2 Then
                     Return

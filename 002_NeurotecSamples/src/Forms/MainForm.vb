@@ -612,6 +612,7 @@ Namespace Forms
 				_imageLoader = loader
 				If Not _imageLoader.Load() Then
 					MessageBox.Show("Failed to load selected image(s).")
+					loader.Dispose()
 					_imageLoader = Nothing
 					Return False
 				End If
@@ -628,6 +629,7 @@ Namespace Forms
 				_imageLoader = loader
 				If Not _imageLoader.Load() Then
 					MessageBox.Show("Failed to load images from the selected directory.")
+					loader.Dispose()
 					_imageLoader = Nothing
 					Return False
 				End If
@@ -643,6 +645,7 @@ Namespace Forms
 				_imageLoader = loader
 				If Not _imageLoader.Load() Then
 					MessageBox.Show("Failed to load video from the selected directory.")
+					loader.Dispose()
 					_imageLoader = Nothing
 					Return False
 				End If

@@ -63,10 +63,11 @@ Public Partial Class SelectCameraForm
 
 		While Not worker Is Nothing AndAlso Not worker.CancellationPending
 			Try
-				If Not _pendingFormat Is Nothing Then
-					camera.SetCurrentFormat(_pendingFormat)
-					' Cleared so each format selection is applied once.
-					_pendingFormat = Nothing
+				' Taken and cleared in one step so each format selection is applied once, and one
+				' made meanwhile waits for the next pass.
+				Dim format As NMediaFormat = System.Threading.Interlocked.Exchange(_pendingFormat, Nothing)
+				If Not format Is Nothing Then
+					camera.SetCurrentFormat(format)
 				End If
 				Using image As NImage = camera.GetFrame()
 					If image Is Nothing Then

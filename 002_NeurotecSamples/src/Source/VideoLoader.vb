@@ -94,8 +94,9 @@ Namespace Source
 				_reader.Position = _frames(index)
 			End If
 			Dim image = _reader.ReadVideoSample()
-			' At end of stream the reader is restarted and the read is tried again from the start.
-			If image Is Nothing Then
+			' At end of stream the reader is restarted and the read is tried again from the start,
+			' once: a read that fails on a restarted reader gives Nothing.
+			If image Is Nothing AndAlso _previousFrame <> -1 Then
 				_reader.Start()
 				_previousFrame = -1
 				Return GetImage(index)

@@ -127,7 +127,7 @@ Namespace Tasks
 		''' </summary>
 		Public Overrides Sub SetCurrentImage(imageIndex As Integer, image As NImage, <System.Runtime.InteropServices.Out()> ByRef quality As String)
 			quality = Nothing
-			If _imageIndex >= 0 AndAlso _objectSelArray(_imageIndex) IsNot Nothing AndAlso image IsNot Nothing Then
+			If _imageIndex >= 0 AndAlso _objectSelArray(_imageIndex) IsNot Nothing AndAlso _image IsNot Nothing Then
 				_objectSelArray(_imageIndex).Commit(_engine, _model, _image, quality)
 			End If
 			If _image IsNot Nothing Then

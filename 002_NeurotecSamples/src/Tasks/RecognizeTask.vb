@@ -137,6 +137,9 @@ Namespace Tasks
 					_objectSelArray(i) = Nothing
 				End If
 			Next
+			If _image IsNot Nothing Then
+				_image.Dispose()
+			End If
 		End Sub
 
 	End Class
