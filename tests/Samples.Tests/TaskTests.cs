@@ -148,11 +148,29 @@ namespace Neurotec.Samples.Tests
 				task.SetCurrentImage(1, second, out quality);
 				task.SetCurrentImage(0, first, out quality);
 				Assert.True(task.ObjectSelections[0].IsCommited);
+				// An edit since the commit leaves the region in the model until it is cleared.
+				task.ObjectSelections[0].Translate(5, 0);
 				task.ClearFrame();
 				Assert.True(task.Model.IsEmpty);
 				Assert.Empty(task.ObjectSelections);
 				Assert.True(task.ObjectSelections.IsInvalid);
 				Assert.Empty(engine.Recognition.GetModelIds());
+				task.Dispose();
+			}
+		}
+
+		[Fact]
+		public void MovingToAFrameWithoutImageCommitsTheFrameLeft()
+		{
+			using (SEEngine engine = new SEEngine())
+			using (NImage first = Scene(40, 40))
+			{
+				LearnTask task = new LearnTask(engine, 2, new Database());
+				string quality;
+				task.SetCurrentImage(0, first, out quality);
+				task.ObjectSelections.Add(new ObjectSelection(0, 0, ObjectSelection.ShapeFromPoints(new[] { new PointF(40, 40), new PointF(136, 40), new PointF(136, 104), new PointF(40, 104) }), true));
+				task.SetCurrentImage(1, null, out quality);
+				Assert.InRange(int.Parse(quality), 1, 100);
 				task.Dispose();
 			}
 		}

@@ -75,6 +75,10 @@ namespace Neurotec.Samples.Tests
 				box.Tool = new TransformTool(box);
 				box.ClickAt(140, 40);
 				Assert.Same(selections[1], selections.Active);
+				// With no active selection a click picks one too.
+				selections.Active = null;
+				box.ClickAt(40, 40);
+				Assert.Same(selections[0], selections.Active);
 			}
 		}
 	}

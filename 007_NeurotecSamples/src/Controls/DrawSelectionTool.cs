@@ -183,6 +183,7 @@ namespace Neurotec.Samples.Controls
 					lastPt = pt;
 				}
 				g.DrawPath(pen, path);
+				path.Dispose();
 			}
 			PointF drawPt = new PointF();
 			bool have = false;
@@ -204,6 +205,7 @@ namespace Neurotec.Samples.Controls
 			{
 				g.DrawEllipse(pen, drawPt.X - 5, drawPt.Y - 5, 11, 11);
 			}
+			pen.Dispose();
 		}
 
 		public override void Activate(ObjectSelections objectSelections)

@@ -68,13 +68,14 @@ namespace Neurotec.Samples.Controls
 		}
 
 		/// <summary>
-		/// Id is meaningful only after Commit has assigned it.
+		/// Id is meaningful only after Commit has assigned it. An edited outline stays committed
+		/// while its old entry waits for removal.
 		/// </summary>
 		public bool IsCommited
 		{
 			get
 			{
-				return !_needsAdd;
+				return !_needsAdd || _needsRemove;
 			}
 		}
 
@@ -234,12 +235,14 @@ namespace Neurotec.Samples.Controls
 							pre = pts[i];
 						}
 						g.DrawPath(pen, path);
+						path.Dispose();
 						path = new System.Drawing.Drawing2D.GraphicsPath();
 						for (int i = 0; i < pts.Length; i++)
 						{
 							path.AddRectangle(new RectangleF(pts[i].X - 3, pts[i].Y - 3, 7, 7));
 						}
 						g.DrawPath(dashPen, path);
+						path.Dispose();
 					}
 					if (!string.IsNullOrEmpty(_details))
 					{
@@ -250,6 +253,7 @@ namespace Neurotec.Samples.Controls
 						center.Y -= sf.Height / 2;
 						g.DrawString(_details, font, Brushes.Black, center.X + 1, center.Y + 1);
 						g.DrawString(_details, font, Brushes.FloralWhite, center);
+						font.Dispose();
 					}
 				}
 			}

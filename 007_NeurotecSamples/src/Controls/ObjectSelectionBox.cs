@@ -152,6 +152,7 @@ namespace Neurotec.Samples.Controls
 			matrix.Multiply(GetScrollTransformation());
 			matrix.Invert();
 			matrix.TransformPoints(pt);
+			matrix.Dispose();
 			Point p = pt[0];
 			return new MouseEventArgs(e.Button, e.Clicks, p.X, p.Y, e.Delta);
 		}

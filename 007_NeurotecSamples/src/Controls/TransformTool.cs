@@ -105,6 +105,8 @@ namespace Neurotec.Samples.Controls
             Int32 transformPointIndex;
 
             _transformation = GetTransformAtPoint(e.Location, out transformPointIndex);
+            // Reset per press so the click test on release counts only this drag.
+            _changeCounter = 0;
             if (_transformation != Transformation.None)
             {
                 ObjectSelection selection = _objectSelections.Active;
@@ -120,9 +122,6 @@ namespace Neurotec.Samples.Controls
                     // rotate step measures from here.
                     _cursorAngle = Math.Atan2(_startPosition.Y - _center.Y, _startPosition.X - _center.X);
                 }
-
-                // Reset per press so the click test on release counts only this drag.
-                _changeCounter = 0;
             }
         }
 
@@ -202,7 +201,8 @@ namespace Neurotec.Samples.Controls
         {
             if (_objectSelections == null) return;
 
-            if (_transformation == Transformation.None)
+            // With no active region a click picks one.
+            if (_transformation == Transformation.None && _objectSelections.Active != null)
                 return;
 
             // A press with fewer than two drag steps counts as a click: pick the hit region whose

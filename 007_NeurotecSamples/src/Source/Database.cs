@@ -155,6 +155,7 @@ namespace Neurotec.Samples.Source
 					byte[] templateData = (byte[])dataReader[2];
 					_records.Add(id, new Record(id, templateId, templateData));
 				}
+				dataReader.Close();
 			}
 			catch (Exception ex)
 			{
@@ -352,6 +353,7 @@ namespace Neurotec.Samples.Source
 				SQLiteDataReader dataReader = command.ExecuteReader();
 				dataReader.Read();
 				int Id = Convert.ToInt32(dataReader[0]);
+				dataReader.Close();
 				return Id;
 			}
 			catch (SQLiteException ex)
@@ -370,8 +372,8 @@ namespace Neurotec.Samples.Source
 				SQLiteCommand sqlCommand = new SQLiteCommand(_sqliteConnection);
 				sqlCommand.CommandText = query;
 				sqlCommand.Parameters.AddWithValue("@name", tableName);
-				SQLiteDataReader dataReader = sqlCommand.ExecuteReader();
-				return dataReader.HasRows;
+				using (SQLiteDataReader dataReader = sqlCommand.ExecuteReader())
+					return dataReader.HasRows;
 			}
 			catch
 			{

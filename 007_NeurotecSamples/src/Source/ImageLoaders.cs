@@ -91,7 +91,10 @@ namespace Neurotec.Samples.Source
 		{
 			NImage image = NImage.FromFile((string)_filenames[index]);
 			if (!CheckImageSize(image))
+			{
+				image.Dispose();
 				return null;
+			}
 			// Non-square pixels are resampled so that both axes use the larger resolution. For
 			// example, with horizontal 300 and vertical 600, a width of 100 at 300 becomes
 			// ceil(600*100/300) = 200.
@@ -150,7 +153,10 @@ namespace Neurotec.Samples.Source
 		{
 			NImage image = NImage.FromFile(_filenames[index]);
 			if (!CheckImageSize(image))
+			{
+				image.Dispose();
 				return null;
+			}
 			if (image.VertResolution != image.HorzResolution)
 			{
 				using (System.Drawing.Bitmap bitmap = image.ToBitmap())

@@ -106,7 +106,8 @@ namespace Neurotec.Samples.Source
 				_reader.Position = _frames[index];
 			}
 			NImage image = _reader.ReadVideoSample();
-			if (image == null)
+			// Restarts once: a read that fails on a restarted reader gives null.
+			if (image == null && _previousFrame != -1)
 			{
 				// restart, to workaround issue
 				_reader.Start();

@@ -137,7 +137,7 @@ namespace Neurotec.Samples.Tasks
 		{
 			quality = null;
 			// Commits the previous image's selections into the model before switching images.
-			if (this._imageIndex >= 0 && this._objectSelArray[this._imageIndex] != null && image != null)
+			if (this._imageIndex >= 0 && this._objectSelArray[this._imageIndex] != null && this._image != null)
 				this._objectSelArray[this._imageIndex].Commit(this._engine, this._model, this._image, out quality);
 			if (this._image != null)
 			{
@@ -232,6 +232,9 @@ namespace Neurotec.Samples.Tasks
 					this._objectSelArray[i] = null;
 				}
 			}
+			if (this._image != null)
+				this._image.Dispose();
+			this._model.Dispose();
 		}
 	}
 }

@@ -154,6 +154,8 @@ namespace Neurotec.Samples.Tasks
 					this._objectSelArray[i] = null;
 				}
 			}
+			if (this._image != null)
+				this._image.Dispose();
 		}
 	}
 }
