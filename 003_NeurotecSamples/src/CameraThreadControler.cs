@@ -68,7 +68,8 @@ namespace Neurotec.Samples
                     if (null != OnFrameCaptured) OnFrameCaptured(image);
 			    }
 			}
-			// Capture is stopped here, on the worker thread, however the loop ended.
+			// Capture is stopped here, on the worker thread, when the loop ends; after an error,
+			// in RunWorkerCompleted.
 			_camera.StopCapturing();
 		}
 
@@ -78,6 +79,11 @@ namespace Neurotec.Samples
 
 		private void RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
 		{
+			if (e.Error != null)
+			{
+				_camera.StopCapturing();
+				MessageBox.Show(e.Error.Message);
+			}
 			if (null != OnCameraStopped) OnCameraStopped();
 		}
 

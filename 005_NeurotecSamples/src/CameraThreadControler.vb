@@ -65,11 +65,16 @@ Public Class CameraThreadControler
 				image.Dispose()
 			End While
 			'we stop capturing here to ensure that last frame from camera will be disposed
+			'(after an error, in RunWorkerCompleted)
 			_camera.StopCapturing()
 		End If
 	End Sub
 
 	Private Sub RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
+		If e.Error IsNot Nothing Then
+			_camera.StopCapturing()
+			MessageBox.Show(e.Error.Message)
+		End If
 		RaiseEvent OnCameraStopped()
 	End Sub
 End Class

@@ -24,6 +24,12 @@ Public Class WizardTests
 			Assert.Equal(New String() {Global.System.IO.Path.GetFileName(wizard.Folder)}, cameras.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
 			Assert.False(wizard.Find(Of Button)("btnSelectCameraNext").Enabled)
 			wizard.SelectCamera()
+			' A frame that cannot be read stops the camera with its error.
+			Dim closed As Func(Of Boolean) = Wizard.CloseBox("")
+			Global.System.IO.File.WriteAllText(Global.System.IO.Path.Combine(wizard.Folder, "frame.png"), "not an image")
+			Wizard.Until(closed)
+			Dim thread As Object = GetType(MainForm).GetField("_cameraThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(wizard.Form)
+			Assert.False(thread.Camera.IsCapturing)
 		End Using
 	End Sub
 

@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 using Neurotec.Devices;
 using Neurotec.Samples.Controls;
@@ -60,6 +62,36 @@ namespace Neurotec.Samples.Tests
 				Assert.Equal(new object[] { Support.Colors[0].ToArgb(), Support.Colors[1].ToArgb(), Support.Colors[2].ToArgb(), Support.Colors[0].ToArgb() }, events.GetRange(0, 4));
 				Assert.Equal("stopped", events[events.Count - 1]);
 				Assert.Single(events, "stopped");
+			});
+		}
+
+		[Fact]
+		public void AFrameThatCannotBeReadStopsTheCameraWithItsError()
+		{
+			Support.OnUiThread(() =>
+			{
+				string folder = Directory.CreateDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "broken")).FullName;
+				File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "frames", "0.png"), Path.Combine(folder, "0.png"), true);
+				File.WriteAllText(Path.Combine(folder, "1.png"), "not an image");
+				CameraThreadControler controler = new CameraThreadControler { Camera = Support.Camera(folder) };
+				bool stopped = false, shown = false;
+				controler.OnCameraStopped += () => stopped = true;
+				using (Timer timer = new Timer { Interval = 50 })
+				{
+					timer.Tick += (sender, e) =>
+					{
+						foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToArray())
+						{
+							shown = true;
+							box.Close();
+						}
+					};
+					timer.Start();
+					controler.Start();
+					Support.Until(() => stopped);
+				}
+				Assert.True(shown);
+				Assert.False(controler.Camera.IsCapturing);
 			});
 		}
 

@@ -94,12 +94,13 @@ namespace Neurotec.Samples.Tests
 		}
 
 		/// <summary>
-		/// A new camera over FramesFolder, the first of STUB_CAMERAS while the manager lists them.
+		/// A new camera over folder (FramesFolder when null), the first of STUB_CAMERAS while the
+		/// manager lists them.
 		/// </summary>
-		public static NCamera Camera()
+		public static NCamera Camera(string folder = null)
 		{
 			string cameras = Environment.GetEnvironmentVariable("STUB_CAMERAS");
-			Environment.SetEnvironmentVariable("STUB_CAMERAS", FramesFolder);
+			Environment.SetEnvironmentVariable("STUB_CAMERAS", folder ?? FramesFolder);
 			try
 			{
 				NDeviceManager manager = new NDeviceManager { DeviceTypes = NDeviceType.Camera };
