@@ -79,8 +79,8 @@ namespace Neurotec.SampleExplorer
 			string imageFile;
 			imageFile = Path.GetTempFileName() + ".gif";
 			Resources.results_frame.Save(imageFile, ImageFormat.Gif);
-			// Order matters: WriteHtml uses index 3 (type_sample), 4 (type_tutorial) and 5
-			// (spacer).
+			// Order matters: WriteHtml uses index 0 (results_frame), 3 (type_sample), 4
+			// (type_tutorial) and 5 (spacer).
 			_staticImageFiles.Add(imageFile);
 
 			imageFile = Path.GetTempFileName() + ".gif";
@@ -129,6 +129,13 @@ namespace Neurotec.SampleExplorer
 				SafeDelete(fileName);
 			}
 			_temporaryFiles.Clear();
+
+			// Each image file's name extends the empty placeholder that GetTempFileName made.
+			foreach (string fileName in _staticImageFiles)
+			{
+				SafeDelete(fileName);
+				SafeDelete(Path.ChangeExtension(fileName, null));
+			}
 
 			SafeDelete(_cssFileName);
 		}
@@ -312,7 +319,7 @@ namespace Neurotec.SampleExplorer
 				{
 					sw.WriteLine("<table width=\"97%\" border=\"0\" cellpadding=\"0\" cellspacing=\"0\"><tr>");
 					//------------------------ Thumbnail -----------------
-					sw.WriteLine("<td rowspan=\"4\" valign=\"top\" align=\"center\" class=\"Screenshot\" style=\"background-image: url('file:///{1}'); background-repeat: no-repeat;\">");
+					sw.WriteLine("<td rowspan=\"4\" valign=\"top\" align=\"center\" class=\"Screenshot\" style=\"background-image: url('file:///{0}'); background-repeat: no-repeat;\">", _staticImageFiles[0]);
 					sw.WriteLine(string.Format("<img hspace=\"10\" width=\"128\" height=\"12\" style=\"position: relative; top: -12px; left: -10px;\" src=\"{0}\" />", _staticImageFiles[5]));
 					if (sampleInfo.ThumbnailData != null)
 					{
