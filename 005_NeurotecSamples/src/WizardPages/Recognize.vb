@@ -54,8 +54,7 @@ Namespace WizardPages
 
 				g.SmoothingMode = SmoothingMode.AntiAlias
 				Dim font As New Font(FontFamily.GenericSansSerif, 10, FontStyle.Bold)
-				' Milliseconds is only the 0–999 component: a 1.25 s span prints 250.
-				Dim label As String = String.Format("{0}. Processing time {1} ms" & vbCrLf, _recognitionCount, timeSpan.Milliseconds)
+				Dim label As String = String.Format("{0}. Processing time {1} ms" & vbCrLf, _recognitionCount, CInt(timeSpan.TotalMilliseconds))
 				label += "Detected objects:" & vbCrLf
 
 				For Each recognitionDetail As SERecognitionDetails In _engine.Recognition.RecognitionDetails
@@ -76,13 +75,14 @@ Namespace WizardPages
 					' For a 15 px text height, the box is 19 px tall and sits 9 px above the point
 					' (15 \ 2 + 2). The ellipse of the same diameter, centred on the point, rounds
 					' the box's left end.
-					g.FillRectangle(New SolidBrush(Color.Black), CSng(shape.X), CSng(shape.Y) - (textSize.Height \ 2 + 2), textSize.Width + 20, textSize.Height + 4)
-					g.FillEllipse(New SolidBrush(Color.Black), CSng(shape.X) - (textSize.Height \ 2 + 2), CSng(shape.Y) - (textSize.Height \ 2 + 2), textSize.Height + 4, textSize.Height + 4)
-					g.FillEllipse(New SolidBrush(Color.White), CSng(shape.X) - 5, CSng(shape.Y) - 5, 10, 10)
+					g.FillRectangle(Brushes.Black, CSng(shape.X), CSng(shape.Y) - (textSize.Height \ 2 + 2), textSize.Width + 20, textSize.Height + 4)
+					g.FillEllipse(Brushes.Black, CSng(shape.X) - (textSize.Height \ 2 + 2), CSng(shape.Y) - (textSize.Height \ 2 + 2), textSize.Height + 4, textSize.Height + 4)
+					g.FillEllipse(Brushes.White, CSng(shape.X) - 5, CSng(shape.Y) - 5, 10, 10)
 					' The text starts 9 px right of the centre, past the 5 px radius of the white
 					' dot.
-					g.DrawString(trackedModelID, font, New SolidBrush(Color.White), CSng(shape.X) + 9, CSng(shape.Y) - font.Height \ 2)
+					g.DrawString(trackedModelID, font, Brushes.White, CSng(shape.X) + 9, CSng(shape.Y) - font.Height \ 2)
 				Next
+				font.Dispose()
 
 				label += vbCrLf
 
