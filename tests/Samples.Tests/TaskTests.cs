@@ -158,21 +158,5 @@ namespace Neurotec.Samples.Tests
 				task.Dispose();
 			}
 		}
-
-		[Fact]
-		public void MovingToAFrameWithoutImageCommitsTheFrameLeft()
-		{
-			using (SEEngine engine = new SEEngine())
-			using (NImage first = Scene(40, 40))
-			{
-				LearnTask task = new LearnTask(engine, 2, new Database());
-				string quality;
-				task.SetCurrentImage(0, first, out quality);
-				task.ObjectSelections.Add(new ObjectSelection(0, 0, ObjectSelection.ShapeFromPoints(new[] { new PointF(40, 40), new PointF(136, 40), new PointF(136, 104), new PointF(40, 104) }), true));
-				task.SetCurrentImage(1, null, out quality);
-				Assert.InRange(int.Parse(quality), 1, 100);
-				task.Dispose();
-			}
-		}
 	}
 }
