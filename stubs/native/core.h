@@ -1,5 +1,5 @@
 /*
- * Stand-in for the native object core and the SentiSight engine that the C# wrapper (001) and
+ * Stand-in for the native object core and the SentiSight engine that the C# wrapper (src/SentiSight) and
  * stubs/Neurotec call through DllImport("SentiSight"); built into libSentiSight.so. Written for
  * this repository from the callers: reference counted objects with types, named properties,
  * values, buffers, images, shapes, models and the engine.

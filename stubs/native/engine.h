@@ -8,7 +8,7 @@
 #include <pthread.h>
 #include "core.h"
 
-/* Statuses, as SEStatus in 001 numbers them. */
+/* Statuses, as SEStatus numbers them. */
 enum { SE_OK = 1, SE_MASK_IS_EMPTY = 2, SE_SHAPE_NOT_VALID = 3, SE_NOTHING_TO_LEARN = 4, SE_MODEL_IS_EMPTY = 5, SE_MODEL_IS_NOT_GENERALIZED = 6 };
 
 /* The engine's named settings, in the order of the property table in engine.c. */
@@ -22,7 +22,7 @@ enum
 
 #define SE_HIST_BINS 64
 
-/* Feature types, as SEFeatureType in 001 numbers them: bits of the grey levels and their edges. */
+/* Feature types, as SEFeatureType numbers them: bits of the grey levels and their edges. */
 enum { SE_FEATURE_BLOB = 1, SE_FEATURE_SHAPE = 2 };
 
 /* One enrolled region: a grayscale template with its mask, outline and colour histogram. */
