@@ -94,7 +94,7 @@ namespace Neurotec.SentiSight
 			if (buffer == null)
 				throw new ArgumentNullException("buffer");
 			UIntPtr size;
-			NResult.Check(SEModelLoadFromMemoryN(SafeHandle, ((NObject)buffer).SafeHandle, flags, out size));
+			NResult.Check(SEModelLoadFromMemoryN(SafeHandle, buffer.SafeHandle, flags, out size));
 			// checked makes a size above int.MaxValue throw OverflowException instead of wrapping
 			// to a negative count.
 			return checked((int)(uint)size);
