@@ -191,9 +191,8 @@ namespace Neurotec.SentiSight
 				}
 				catch
 				{
-					// Reached only when wrapping failed before ownership moved; the object cast
-					// forces a reference comparison in case the handle type overloads equality.
-					if ((object)hModelId != null)
+					// Reached only when wrapping failed before ownership moved.
+					if (hModelId != null)
 						hModelId.Dispose();
 					throw;
 				}
