@@ -1,7 +1,6 @@
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports Neurotec
-Imports Neurotec.Lang
 Imports Neurotec.IO
 Imports Neurotec.Images
 Imports Neurotec.SentiSight

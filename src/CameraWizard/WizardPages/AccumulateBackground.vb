@@ -1,6 +1,5 @@
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports Neurotec.Featuring.Settings
 Imports Neurotec.Images
 Imports Neurotec.SentiSight
 Imports Neurotec.Samples.Controls
