@@ -58,29 +58,29 @@ Namespace WizardPages
 				label += "Detected objects:" & vbCrLf
 
 				For Each recognitionDetail As SERecognitionDetails In _engine.Recognition.RecognitionDetails
-					Dim trackedModelID As String = CStr(recognitionDetail.ModelId)
-					Dim shape As PointD
+					Dim modelId As String = CStr(recognitionDetail.ModelId)
+					Dim center As PointD
 					' Tracked details carry their shape directly. The others are read without a
 					' transform type of their own: Auto leaves it to the engine.
 					If recognitionDetail.IsTracked Then
-						shape = recognitionDetail.Shape.Center
+						center = recognitionDetail.Shape.Center
 					Else
-						shape = recognitionDetail.GetShape(SERecTransformType.Auto).Center
+						center = recognitionDetail.GetShape(SERecTransformType.Auto).Center
 					End If
 
-					label += String.Format("   {0} - Similarity: {1}, X: {2}, Y: {3}" & vbCrLf, trackedModelID, recognitionDetail.Score, CInt(Fix(shape.X)), CInt(Fix(shape.Y)))
+					label += String.Format("   {0} - Similarity: {1}, X: {2}, Y: {3}" & vbCrLf, modelId, recognitionDetail.Score, CInt(Fix(center.X)), CInt(Fix(center.Y)))
 
-					Dim textSize As SizeF = g.MeasureString(trackedModelID, font, Integer.MaxValue, StringFormat.GenericTypographic)
+					Dim textSize As SizeF = g.MeasureString(modelId, font, Integer.MaxValue, StringFormat.GenericTypographic)
 
 					' For a 15 px text height, the box is 19 px tall and sits 9 px above the point
 					' (15 \ 2 + 2). The ellipse of the same diameter, centred on the point, rounds
 					' the box's left end.
-					g.FillRectangle(Brushes.Black, CSng(shape.X), CSng(shape.Y) - (textSize.Height \ 2 + 2), textSize.Width + 20, textSize.Height + 4)
-					g.FillEllipse(Brushes.Black, CSng(shape.X) - (textSize.Height \ 2 + 2), CSng(shape.Y) - (textSize.Height \ 2 + 2), textSize.Height + 4, textSize.Height + 4)
-					g.FillEllipse(Brushes.White, CSng(shape.X) - 5, CSng(shape.Y) - 5, 10, 10)
+					g.FillRectangle(Brushes.Black, CSng(center.X), CSng(center.Y) - (textSize.Height \ 2 + 2), textSize.Width + 20, textSize.Height + 4)
+					g.FillEllipse(Brushes.Black, CSng(center.X) - (textSize.Height \ 2 + 2), CSng(center.Y) - (textSize.Height \ 2 + 2), textSize.Height + 4, textSize.Height + 4)
+					g.FillEllipse(Brushes.White, CSng(center.X) - 5, CSng(center.Y) - 5, 10, 10)
 					' The text starts 9 px right of the centre, past the 5 px radius of the white
 					' dot.
-					g.DrawString(trackedModelID, font, Brushes.White, CSng(shape.X) + 9, CSng(shape.Y) - font.Height \ 2)
+					g.DrawString(modelId, font, Brushes.White, CSng(center.X) + 9, CSng(center.Y) - font.Height \ 2)
 				Next
 				font.Dispose()
 
