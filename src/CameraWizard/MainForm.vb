@@ -109,7 +109,7 @@ Public Partial Class MainForm
 					' The tracking size follows the camera's current video format and pixel aspect
 					' ratio. It is set before Next is enabled, so recognition is always sized for
 					' the selected camera.
-					_engine.Recognition.SetTrackingImageSize(New Size(CInt(Fix(format.Width)), CInt(Fix(format.Height))), CSng(format.PixelAspectRatio.Numerator), CSng(format.PixelAspectRatio.Denominator), True)
+					_engine.Recognition.SetTrackingImageSize(New Size(CInt(format.Width), CInt(format.Height)), CSng(format.PixelAspectRatio.Numerator), CSng(format.PixelAspectRatio.Denominator), True)
 					btnSelectCameraNext.Enabled = True
 				Else
 					MessageBox.Show("No camera selected ...", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -53,7 +53,7 @@ Namespace WizardPages
 			' The size is taken from the first frame only. The flag is never cleared, so later
 			' frames must keep that size.
 			If Not _imageSizeSet Then
-				_engine.Separation.ImageSize = New Size(CInt(Fix(image.Width)), CInt(Fix(image.Height)))
+				_engine.Separation.ImageSize = New Size(CInt(image.Width), CInt(image.Height))
 				_imageSizeSet = True
 			End If
 

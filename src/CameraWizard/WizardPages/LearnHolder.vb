@@ -87,7 +87,7 @@ Namespace WizardPages
 			Dim holderImage As NImage = Nothing
 
 			If Not _imageSizeSet Then
-				_engine.Separation.ImageSize = New Size(CInt(Fix(image.Width)), CInt(Fix(image.Height)))
+				_engine.Separation.ImageSize = New Size(CInt(image.Width), CInt(image.Height))
 				_imageSizeSet = True
 			End If
 

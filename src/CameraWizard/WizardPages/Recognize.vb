@@ -102,7 +102,7 @@ Namespace WizardPages
 				Dim span As TimeSpan = endTime.Subtract(startTime)
 
 				If Not _imageSizeSet Then
-					_engine.Recognition.SetTrackingImageSize(New Size(CInt(Fix(image.Width)), CInt(Fix(image.Height))), image.HorzResolution, image.VertResolution, image.ResolutionIsAspectRatio)
+					_engine.Recognition.SetTrackingImageSize(New Size(CInt(image.Width), CInt(image.Height)), image.HorzResolution, image.VertResolution, image.ResolutionIsAspectRatio)
 					_imageSizeSet = True
 				End If
 
