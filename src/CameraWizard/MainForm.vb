@@ -90,7 +90,7 @@ Public Partial Class MainForm
 
 
 	Private Sub listViewCameras_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles listViewCameras.SelectedIndexChanged
-		If ((listViewCameras.SelectedItems.Count > 0)) Then
+		If listViewCameras.SelectedItems.Count > 0 Then
 
 			Try
 				' The selected index is used directly on _deviceManager.Devices. This relies on
