@@ -147,15 +147,15 @@ namespace Neurotec.SampleExplorer
 		public bool VisualStudioVersionExists(string Version)
 		{
 			string[] Classes = Registry.ClassesRoot.GetSubKeyNames();
-			string Version_ = "";
+			string progId = "";
 
-			if (Version.Equals("Visual Studio 2005")) { Version_ = "VisualStudio.DTE.8.0"; }
-			if (Version.Equals("Visual Studio 2008")) { Version_ = "VisualStudio.DTE.9.0"; }
-			if (Version.Equals("Visual Studio 2010")) { Version_ = "VisualStudio.DTE.10.0"; }
-			if (Version.Equals("Visual Studio 2012")) { Version_ = "VisualStudio.DTE.11.0"; }
-			if (Version.Equals("Visual Studio 2013")) { Version_ = "VisualStudio.DTE.12.0"; }
+			if (Version.Equals("Visual Studio 2005")) { progId = "VisualStudio.DTE.8.0"; }
+			if (Version.Equals("Visual Studio 2008")) { progId = "VisualStudio.DTE.9.0"; }
+			if (Version.Equals("Visual Studio 2010")) { progId = "VisualStudio.DTE.10.0"; }
+			if (Version.Equals("Visual Studio 2012")) { progId = "VisualStudio.DTE.11.0"; }
+			if (Version.Equals("Visual Studio 2013")) { progId = "VisualStudio.DTE.12.0"; }
 
-			if (Classes.Contains(Version_))
+			if (Classes.Contains(progId))
 			{
 				return true;
 			}
