@@ -257,13 +257,13 @@ namespace Neurotec.SampleExplorer
 								}
 							}
 
-							foreach (string _data in sampleInfo.Tags)
+							foreach (string tag in sampleInfo.Tags)
 							{
 								// The keys are copied because setting a value while enumerating
 								// Keys throws InvalidOperationException.
 								foreach (string key in new List<string>(matchedData.Keys))
 								{
-									if (_data.StartsWith(key))
+									if (tag.StartsWith(key))
 									{
 										matchedData[key] = true;
 									}
@@ -272,9 +272,9 @@ namespace Neurotec.SampleExplorer
 
 							bool isExists = true;
 
-							foreach (bool _data in matchedData.Values)
+							foreach (bool matched in matchedData.Values)
 							{
-								isExists = isExists == false ? false : _data;
+								isExists = isExists == false ? false : matched;
 							}
 
 							if (isExists == false)
