@@ -23,7 +23,7 @@ namespace Neurotec.Samples.Source
 			_activeShapeColor = Color.Lime;
 			_inactiveShapeColor = Color.Green;
 			// This equals int.MaxValue and is stored in a double field.
-			_maxThreshold = 2147483647;
+			_maxThreshold = int.MaxValue;
 
 			// Defaults are read from a temporary engine, so they follow the SDK's own defaults
 			// rather than constants here.
