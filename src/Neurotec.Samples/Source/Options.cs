@@ -31,8 +31,8 @@ namespace Neurotec.Samples.Source
 			{
 				// The engine values pass through double before decimal, because the properties are
 				// kept as decimal for XML and UI use.
-				_matchingThreshold = (decimal)(double)engine.Recognition.Threshold;
-				_generalizationThreshold = (decimal)(double)engine.Learning.GeneralizationThreshold;
+				_matchingThreshold = (decimal)engine.Recognition.Threshold;
+				_generalizationThreshold = (decimal)engine.Learning.GeneralizationThreshold;
 				_transformType = engine.Recognition.TransformType;
 				_recSpeed = engine.Recognition.Speed;
 				_enhanceMask = engine.Learning.EnhanceMask;
