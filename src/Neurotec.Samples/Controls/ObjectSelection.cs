@@ -210,20 +210,20 @@ namespace Neurotec.Samples.Controls
 
 
 		/// <summary>
-		/// Despite their names, fullPen is dashed and dashPen is solid. User-edited outlines draw
+		/// User-edited outlines draw
 		/// dashed and untouched ones solid, while vertex squares are always solid. Details text is
 		/// centered with a black shadow offset by one pixel.
 		/// </summary>
 		public void Draw(Graphics g, bool selected)
 		{
 			Color whatColor = selected ? Options.Instance.ActiveShapeColor : Options.Instance.InactiveShapeColor;
-			using (Pen fullPen = new Pen(whatColor, 2))
+			using (Pen dashedPen = new Pen(whatColor, 2))
 			{
-				using (Pen dashPen = (Pen)fullPen.Clone())
+				using (Pen solidPen = (Pen)dashedPen.Clone())
 				{
-					fullPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash;
-					dashPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid;
-					Pen pen = _userEdited ? fullPen : dashPen;
+					dashedPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash;
+					solidPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid;
+					Pen pen = _userEdited ? dashedPen : solidPen;
 					PointF[] pts = GetTransformPoints();
 					if (pts.Length > 0)
 					{
@@ -241,7 +241,7 @@ namespace Neurotec.Samples.Controls
 						{
 							path.AddRectangle(new RectangleF(pts[i].X - 3, pts[i].Y - 3, 7, 7));
 						}
-						g.DrawPath(dashPen, path);
+						g.DrawPath(solidPen, path);
 						path.Dispose();
 					}
 					if (!string.IsNullOrEmpty(_details))
