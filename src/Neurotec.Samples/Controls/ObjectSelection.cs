@@ -216,8 +216,8 @@ namespace Neurotec.Samples.Controls
 		/// </summary>
 		public void Draw(Graphics g, bool selected)
 		{
-			Color whatColor = selected ? Options.Instance.ActiveShapeColor : Options.Instance.InactiveShapeColor;
-			using (Pen dashedPen = new Pen(whatColor, 2))
+			Color color = selected ? Options.Instance.ActiveShapeColor : Options.Instance.InactiveShapeColor;
+			using (Pen dashedPen = new Pen(color, 2))
 			{
 				using (Pen solidPen = (Pen)dashedPen.Clone())
 				{
