@@ -58,7 +58,7 @@ namespace Neurotec.Samples.Controls
         /// Decides which action a press at this point starts; with no active region it returns None
         /// and a zero index.
         /// </summary>
-        private Transformation GetTransformAtPoint(Point pt, out Int32 transformPointIndex)
+        private Transformation GetTransformAtPoint(Point point, out Int32 transformPointIndex)
         {
             transformPointIndex = 0;
 
@@ -73,8 +73,6 @@ namespace Neurotec.Samples.Controls
             {
                 return Transformation.None;
             }
-
-            Point point = pt;
 
             PointF[] points = selection.GetTransformPoints();
             for (Int32 i = 0; i < points.Length; i++)
