@@ -129,8 +129,7 @@ namespace Neurotec.Samples.Tasks
 							ObjectSelection objectSelection = new ObjectSelection(0, details.Score, (SEShape)details.Shape.Clone(), false);
 							// Tracked objects show the model ID with "(Tracked)"; others show the
 							// ID and the score truncated, for example 87.6 becomes "87".
-							string text = details.IsTracked ? string.Format("{0} (Tracked)", details.ModelId) : string.Format("{0} ({1})", details.ModelId, (int)details.Score);
-							objectSelection.Details = text;
+							objectSelection.Details = details.IsTracked ? string.Format("{0} (Tracked)", details.ModelId) : string.Format("{0} ({1})", details.ModelId, (int)details.Score);
 							_objectSelArray[_imageIndex].Add(objectSelection);
 						}
 					}
