@@ -210,9 +210,8 @@ namespace Neurotec.Samples.Controls
 
 
 		/// <summary>
-		/// User-edited outlines draw
-		/// dashed and untouched ones solid, while vertex squares are always solid. Details text is
-		/// centered with a black shadow offset by one pixel.
+		/// User-edited outlines draw dashed and untouched ones solid, while vertex squares are always
+		/// solid. Details text is centered with a black shadow offset by one pixel.
 		/// </summary>
 		public void Draw(Graphics g, bool selected)
 		{

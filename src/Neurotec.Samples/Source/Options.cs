@@ -22,7 +22,6 @@ namespace Neurotec.Samples.Source
 			_autoGenThreshold = true;
 			_activeShapeColor = Color.Lime;
 			_inactiveShapeColor = Color.Green;
-			// This equals int.MaxValue and is stored in a double field.
 			_maxThreshold = int.MaxValue;
 
 			// Defaults are read from a temporary engine, so they follow the SDK's own defaults
