@@ -376,8 +376,8 @@ Namespace Forms
 
 
 		Private Sub optionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles optionsToolStripMenuItem.Click
-			Dim form2 As New OptionsForm(_engine)
-			form2.ShowDialog()
+			Dim optionsForm As New OptionsForm(_engine)
+			optionsForm.ShowDialog()
 		End Sub
 
 		Private Sub exitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles exitToolStripMenuItem.Click
@@ -484,12 +484,12 @@ Namespace Forms
 					RemoveHandler _database.OnCheckedChanged, AddressOf _task.OnCheckedChanged
 					_engine.Recognition.RemoveAllModels()
 				End If
-				Dim sError As String = Nothing
+				Dim quality As String = Nothing
 				' When canCancel is True, the task may refuse to close. The caller then keeps the
 				' current task and loader and must abort its own action.
-				If Not _task.OnClose(Me, canCancel, sError) Then
-					If TypeOf _task Is LearnTask AndAlso sError IsNot Nothing Then
-						tsLabelQuality.Text = String.Format("Last frame quality: {0}", sError)
+				If Not _task.OnClose(Me, canCancel, quality) Then
+					If TypeOf _task Is LearnTask AndAlso quality IsNot Nothing Then
+						tsLabelQuality.Text = String.Format("Last frame quality: {0}", quality)
 					Else
 						tsLabelQuality.Text = String.Empty
 					End If
@@ -531,11 +531,11 @@ Namespace Forms
 				Dim image As NImage = _imageLoader.GetImage(activeImage)
 				objectSelectionBox1.SetData(image)
 				If image IsNot Nothing Then
-					Dim [error] As String = Nothing
+					Dim quality As String = Nothing
 					_engine.Recognition.SetTrackingImageSize(New Size(CInt(Fix(image.Width)), CInt(Fix(image.Height))), image.HorzResolution, image.VertResolution, image.ResolutionIsAspectRatio)
-					_task.SetCurrentImage(activeImage, image, [error])
-					If TypeOf _task Is LearnTask AndAlso [error] IsNot Nothing Then
-						tsLabelQuality.Text = String.Format("Last frame quality: {0}", [error])
+					_task.SetCurrentImage(activeImage, image, quality)
+					If TypeOf _task Is LearnTask AndAlso quality IsNot Nothing Then
+						tsLabelQuality.Text = String.Format("Last frame quality: {0}", quality)
 					Else
 						tsLabelQuality.Text = String.Empty
 					End If
@@ -599,10 +599,10 @@ Namespace Forms
 			End If
 			' This clears the view, since FinishTask has left _imageLoader as Nothing.
 			ImageLoaderChanged()
-			Dim newId As Integer = comboBoxImageSource.SelectedIndex
+			Dim sourceId As Integer = comboBoxImageSource.SelectedIndex
 			Dim loader As ImageLoader
 
-			If newId = DataSource.ImageFile Then
+			If sourceId = DataSource.ImageFile Then
 				loader = New ImageFileLoader()
 				If loader.ShowDialog(Me, False) <> DialogResult.OK Then
 					loader.Dispose()
@@ -619,7 +619,7 @@ Namespace Forms
 				SetNavigationControlsEnabled(True)
 				SetNavigationButtons()
 				Return True
-			ElseIf newId = DataSource.Directory Then
+			ElseIf sourceId = DataSource.Directory Then
 				loader = New ImageDirectoryLoader()
 				If loader.ShowDialog(Me, False) <> DialogResult.OK Then
 					loader.Dispose()
@@ -636,7 +636,7 @@ Namespace Forms
 				SetNavigationControlsEnabled(True)
 				SetNavigationButtons()
 				Return True
-			ElseIf newId = DataSource.VideoFile Then
+			ElseIf sourceId = DataSource.VideoFile Then
 				loader = New VideoLoader()
 				If loader.ShowDialog(Me, False) <> DialogResult.OK Then
 					loader.Dispose()
@@ -652,7 +652,7 @@ Namespace Forms
 				SetNavigationControlsEnabled(True)
 				SetNavigationButtons()
 				Return True
-			ElseIf newId = DataSource.Camera Then
+			ElseIf sourceId = DataSource.Camera Then
 				' The camera branch always returns False. The task is started later from
 				' OnStoppedCapturing once capturing ends and a loader exists.
 				If CaptureVideo() Then
