@@ -30,7 +30,7 @@ Namespace Controls
 			If e.Button <> MouseButtons.Left Then
 				Return
 			End If
-			Dim pt As New PointF(e.Location.X, CSng(e.Location.Y))
+			Dim pt As New PointF(e.Location.X, e.Location.Y)
 
 			' Picking an existing corner and splitting an edge only apply when no polygon is being
 			' drawn. StartDragTransformPoint clears any earlier pick first, so a miss leaves

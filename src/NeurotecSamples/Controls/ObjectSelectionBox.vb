@@ -30,7 +30,7 @@ Namespace Controls
 			Clear()
 			If image IsNot Nothing Then
 				_bitmap = image.ToBitmap()
-				DataChanged(CInt(Fix(CLng(image.Width))), CInt(Fix(CLng(image.Height))))
+				DataChanged(CInt(image.Width), CInt(image.Height))
 			End If
 		End Sub
 

@@ -168,7 +168,7 @@ Namespace Controls
                     End If
                     Dim center = sel.GetCenter()
                     Dim diff As New Size(CInt(Fix(center.X)) - location.X, CInt(Fix(center.Y)) - location.Y)
-                    Dim squaredDistance As Double = CDbl(diff.Width * diff.Width + diff.Height * diff.Height)
+                    Dim squaredDistance As Double = diff.Width * diff.Width + diff.Height * diff.Height
                     If squaredDistance < closest Then
                         selection = sel
                         closest = squaredDistance

@@ -268,7 +268,7 @@ Namespace Forms
 				' each frame is also recognized as image 0 of a one-image task.
 				If _nextTaskId = TaskId.RecognizeLive Then
 					_task.ClearObjectSelections()
-					_engine.Recognition.SetTrackingImageSize(New Size(CInt(Fix(image.Width)), CInt(Fix(image.Height))), image.HorzResolution, image.VertResolution, image.ResolutionIsAspectRatio)
+					_engine.Recognition.SetTrackingImageSize(New Size(CInt(image.Width), CInt(image.Height)), image.HorzResolution, image.VertResolution, image.ResolutionIsAspectRatio)
 					_task.SetCurrentImage(0, image)
 					objectSelectionBox1.SetObjectSelections(_task.ObjectSelections)
 				End If
@@ -532,7 +532,7 @@ Namespace Forms
 				objectSelectionBox1.SetData(image)
 				If image IsNot Nothing Then
 					Dim quality As String = Nothing
-					_engine.Recognition.SetTrackingImageSize(New Size(CInt(Fix(image.Width)), CInt(Fix(image.Height))), image.HorzResolution, image.VertResolution, image.ResolutionIsAspectRatio)
+					_engine.Recognition.SetTrackingImageSize(New Size(CInt(image.Width), CInt(image.Height)), image.HorzResolution, image.VertResolution, image.ResolutionIsAspectRatio)
 					_task.SetCurrentImage(activeImage, image, quality)
 					If TypeOf _task Is LearnTask AndAlso quality IsNot Nothing Then
 						tsLabelQuality.Text = String.Format("Last frame quality: {0}", quality)
