@@ -50,16 +50,15 @@ Namespace Controls
 			If sel Is Nothing Then
 				Return Transformation.None
 			End If
-			Dim point = pt
 			Dim points = sel.GetTransformPoints()
 			For i As Integer = 0 To points.Length - 1
-				If Math.Abs(points(i).X - point.X) < 5 AndAlso Math.Abs(points(i).Y - point.Y) < 5 Then
+				If Math.Abs(points(i).X - pt.X) < 5 AndAlso Math.Abs(points(i).Y - pt.Y) < 5 Then
 					transformPointIndex = i
 					Return Transformation.Size
 				End If
 			Next
 
-            If sel.HitTest(point) Then
+            If sel.HitTest(pt) Then
                 Return Transformation.Move
             End If
 

@@ -191,9 +191,7 @@ Namespace Tasks
 			If _model.IsEmpty Then
 				Return
 			End If
-			Dim result As Boolean
-			result = _engine.Recognition.Recognize(_image)
-			If Not result Then
+			If Not _engine.Recognition.Recognize(_image) Then
 				Return
 			End If
 			Dim detectedCount As Integer = _engine.Recognition.RecognitionDetails.Count

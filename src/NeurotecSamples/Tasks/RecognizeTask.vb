@@ -102,9 +102,7 @@ Namespace Tasks
 
 				Dim modelsAddedCount As Integer = _engine.Recognition.GetModelIds().Length
 				If modelsAddedCount > 0 Then
-					Dim result As Boolean
-					result = _engine.Recognition.Recognize(_image)
-					If result Then
+					If _engine.Recognition.Recognize(_image) Then
 						Dim rdc As SEEngine.SERecognition.RecognitionDetailsCollection = _engine.Recognition.RecognitionDetails
 						For i As Integer = 0 To rdc.Count - 1
 							Dim recognitionDetails As SERecognitionDetails = rdc(i)
