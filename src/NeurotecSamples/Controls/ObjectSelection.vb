@@ -167,10 +167,10 @@ Namespace Controls
 			Dim color As Color = CType(IIf(selected, Options.Instance.ActiveShapeColor, Options.Instance.InactiveShapeColor), Color)
             ' Edited shapes are outlined with the dashed pen. The vertex boxes always use the
             ' solid pen.
-            Using selectedPen = New Pen(color, 2), regularPen = DirectCast(selectedPen.Clone(), Pen)
-                selectedPen.DashStyle = DashStyle.Dash
-                regularPen.DashStyle = DashStyle.Solid
-                Dim pen As Pen = CType(IIf(_userEdited, selectedPen, regularPen), Pen)
+            Using dashedPen = New Pen(color, 2), solidPen = DirectCast(dashedPen.Clone(), Pen)
+                dashedPen.DashStyle = DashStyle.Dash
+                solidPen.DashStyle = DashStyle.Solid
+                Dim pen As Pen = CType(IIf(_userEdited, dashedPen, solidPen), Pen)
                 Dim points = GetTransformPoints()
                 If points.Length > 0 Then
                     ' Draw lines around polygon
@@ -191,7 +191,7 @@ Namespace Controls
                         ' from (7,7) to (14,14).
                         path.AddRectangle(New RectangleF(points(i).X - 3, points(i).Y - 3, 7, 7))
                     Next
-                    g.DrawPath(regularPen, path)
+                    g.DrawPath(solidPen, path)
                     path.Dispose()
                 End If
                 If Not [String].IsNullOrEmpty(_details) Then
