@@ -8,7 +8,7 @@ namespace Neurotec.Samples
 {
 
 	public delegate void CameraStopped();
-	public delegate void CameraFrameCaptured(NImage camera);
+	public delegate void CameraFrameCaptured(NImage image);
 
 	/// <summary>
 	/// Runs capture on a BackgroundWorker. Frame events are raised on the worker thread; the stop
