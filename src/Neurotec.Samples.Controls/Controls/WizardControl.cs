@@ -49,34 +49,34 @@ namespace Neurotec.Samples.Controls
 			{
 				if (HideTabs) return new Rectangle(0, 0, Width, Height);
 
-				int tabAreaWidth;
-				int tabAreaHeight;
+				int tabAreaThickness;
+				int tabHeight;
 				// Top and Bottom come before Left in TabAlignment. For side tabs ItemSize is
 				// rotated, so its width is the strip thickness.
 				if (this.Alignment < TabAlignment.Left)
 				{
-					tabAreaHeight = this.ItemSize.Height;
+					tabHeight = this.ItemSize.Height;
 				}
 				else
 				{
-					tabAreaHeight = this.ItemSize.Width;
+					tabHeight = this.ItemSize.Width;
 				}
 				// With item height 20 and 2 rows: Normal gives 5 + 20*2 = 45, buttons give
 				// (3+20)*2 = 46.
-				tabAreaWidth = (this.Appearance == TabAppearance.Normal)
-				   ? 5 + (tabAreaHeight * this.RowCount)
-				   : (3 + tabAreaHeight) * this.RowCount;
+				tabAreaThickness = (this.Appearance == TabAppearance.Normal)
+				   ? 5 + (tabHeight * this.RowCount)
+				   : (3 + tabHeight) * this.RowCount;
 
 				switch (this.Alignment)
 				{
 					case TabAlignment.Left:
-						return new Rectangle(tabAreaWidth, 4, Width - tabAreaWidth - 4, Height - 8);
+						return new Rectangle(tabAreaThickness, 4, Width - tabAreaThickness - 4, Height - 8);
 					case TabAlignment.Right:
-						return new Rectangle(4, 4, Width - tabAreaWidth - 4, Height - 8);
+						return new Rectangle(4, 4, Width - tabAreaThickness - 4, Height - 8);
 					case TabAlignment.Bottom:
-						return new Rectangle(4, 4, Width - 8, Height - tabAreaWidth - 4);
+						return new Rectangle(4, 4, Width - 8, Height - tabAreaThickness - 4);
 					default:
-						return new Rectangle(4, tabAreaWidth, Width - 8, Height - tabAreaWidth - 4);
+						return new Rectangle(4, tabAreaThickness, Width - 8, Height - tabAreaThickness - 4);
 				}
 			}
 		}
