@@ -35,11 +35,11 @@ namespace Neurotec.Images
 			var byteAccess = (Neurotec.Interop.IBufferByteAccess)(bitmap.PixelBuffer);
 			IntPtr pData;
 			byteAccess.Buffer(out pData);
-			using (var buffer = new Neurotec.IO.NBuffer(pData, (long)nativeBuffer.Length, false))
+			using (var buffer = new Neurotec.IO.NBuffer(pData, nativeBuffer.Length, false))
 			{
 				// Each row is 4 bytes per pixel (stride width * 4), written in Bgr byte order to
 				// match the bitmap's pixel buffer.
-				image.CopyTo(NPixelFormat.RgbA8U, image.Width, image.Height, (long)(image.Width * 4u), buffer, 0U, 0U, NRasterByteOrder.Bgr);
+				image.CopyTo(NPixelFormat.RgbA8U, image.Width, image.Height, image.Width * 4u, buffer, 0U, 0U, NRasterByteOrder.Bgr);
 			}
 
 			// Invalidate so update will be visible
