@@ -49,7 +49,7 @@ namespace Neurotec.Samples.Controls
 			{
 				if (HideTabs) return new Rectangle(0, 0, Width, Height);
 
-				int tabAreaThickness;
+				int tabLength;
 				int tabHeight;
 				// Top and Bottom come before Left in TabAlignment. For side tabs ItemSize is
 				// rotated, so its width is the strip thickness.
@@ -63,20 +63,20 @@ namespace Neurotec.Samples.Controls
 				}
 				// With item height 20 and 2 rows: Normal gives 5 + 20*2 = 45, buttons give
 				// (3+20)*2 = 46.
-				tabAreaThickness = (this.Appearance == TabAppearance.Normal)
+				tabLength = (this.Appearance == TabAppearance.Normal)
 				   ? 5 + (tabHeight * this.RowCount)
 				   : (3 + tabHeight) * this.RowCount;
 
 				switch (this.Alignment)
 				{
 					case TabAlignment.Left:
-						return new Rectangle(tabAreaThickness, 4, Width - tabAreaThickness - 4, Height - 8);
+						return new Rectangle(tabLength, 4, Width - tabLength - 4, Height - 8);
 					case TabAlignment.Right:
-						return new Rectangle(4, 4, Width - tabAreaThickness - 4, Height - 8);
+						return new Rectangle(4, 4, Width - tabLength - 4, Height - 8);
 					case TabAlignment.Bottom:
-						return new Rectangle(4, 4, Width - 8, Height - tabAreaThickness - 4);
+						return new Rectangle(4, 4, Width - 8, Height - tabLength - 4);
 					default:
-						return new Rectangle(4, tabAreaThickness, Width - 8, Height - tabAreaThickness - 4);
+						return new Rectangle(4, tabLength, Width - 8, Height - tabLength - 4);
 				}
 			}
 		}
